@@ -478,7 +478,7 @@ Partial Public Class FormNest01
                             ViewSheet = swViewItem.Sheet
 
                             ' Views whose name starts with "*" are skipped.
-                            If Not Left(swViewItem.Name, 1) = "*" Then
+                            If Not Strings.Left(swViewItem.Name, 1) = "*" Then
                                 lstNestSw.Items.Add("**************")
                                 lstNestSw.Items.Add("eigSheet.GetName     " & ViewSheet.GetName)
                                 lstNestSw.Items.Add("    eigSheet.GetName     " & ViewSheet.GetName & "    swView.Name     " & swViewItem.Name _
