@@ -26,6 +26,7 @@ Public Class Harness
         Environment.CurrentDirectory = Folder
         DialogTimer.Start()
         Form = New FormNest01()
+        CType(Field("setTing"), Global.System.Configuration.ApplicationSettingsBase).Reset()
         If Show Then
             Form.Show()
             Application.DoEvents()
@@ -115,6 +116,89 @@ Public Class Harness
     Public Function Find(Of T As Control)(Name As String) As T
         Return CType(Form.Controls.Find(Name, True).FirstOrDefault(), T)
     End Function
+
+    ' ---------------------------------------------------------------- chains and commands
+
+    ''' <summary>Hands the host stand-in to the form, where a successful connection leaves it.</summary>
+    Public Sub Connect(App As SldWorks)
+        SetField("swApp", App)
+        SetField("SolidWorksDa", True)
+    End Sub
+
+    ''' <summary>"Makros Erstellen > Erweiterte Makros", answered Yes: the preset chains.</summary>
+    Public Sub BuildPresets()
+        Answer(DialogResult.Yes)
+        Me.Call("ErweiterteMakrosErstellen")
+    End Sub
+
+    ''' <summary>The name ("MakroKette n") of the chain with this text.</summary>
+    Public Function Chain(Text As String) As String
+        Return CStr(Rows("SELECT MakroKetteName FROM tblMakroKette WHERE MakroKetteText = '" & Text.Replace("'", "''") & "'").Single()(0))
+    End Function
+
+    ''' <summary>A new chain for all document types, holding one command with its default options.</summary>
+    Public Function NewChain(Command As String, Bereich As String) As String
+        Me.Call("MakroKetteSave", 0L, "Test " & Command, "Yes", "Yes", "Yes", Bereich, "0")
+        Dim name = CStr(Field("MakroKetteNamePub"))
+        Me.Call("BefehlInsert", name, Command, Me.Call("FunArrEnumWert", Command, 0, "ArrEnum"),
+                Me.Call("FunArrEnumWert", Command, 0, "ArrEnumWert"), Me.Call("FunArrEnumWert", Command, 0, "ArrTyp"))
+        Return name
+    End Function
+
+    ''' <summary>Sets one option of every command of a chain to a value.</summary>
+    Public Sub SetOption(ChainName As String, OptionName As String, Value As String)
+        Using conn As New SQLiteConnection("Data Source=NestSwData.db;Version=3")
+            conn.Open()
+            Using cmd = conn.CreateCommand()
+                cmd.CommandText = "UPDATE tblMakroKetteCommandEnum SET EnumWert = @w WHERE Enum = @e AND MaccComm LIKE @m"
+                cmd.Parameters.AddWithValue("@w", Value)
+                cmd.Parameters.AddWithValue("@e", OptionName)
+                cmd.Parameters.AddWithValue("@m", ChainName & "÷%")
+                Assert.True(cmd.ExecuteNonQuery() > 0, "no option " & OptionName)
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>The sub that the dispatcher calls for each command name.</summary>
+    Public Shared ReadOnly Commands As New Dictionary(Of String, String) From {
+        {"Anmerkungen bearbeiten", "AnmerkungBearbeiten"}, {"Tangentiale Kante", "AnsichtTangentialeKante"},
+        {"Bemassung Genauigkeit", "BemassungGenauigkeit"}, {"Bemassung Text zentrieren", "BemassungTextZentrieren"},
+        {"Bemassung Pfeilseite", "BemassungPfeilseiteEinstellen"}, {"Bemassung Pfeile Typ", "BemassungPfeileTyp"},
+        {"Bemassung Text", "BemassungText"}, {"Bemassung Toleranz", "BemassungToleranz"},
+        {"Einblenden Alles", "DisplayAllTypes"}, {"Ausblenden einblenden", "SetDisplay"},
+        {"Zeichnung Struktur", "ZeichnungStruktur"}, {"Blatt Einstellung", "SheetSetup"},
+        {"Stückliste mit Ansichten verbinden", "AnsichteAnStueckliste"}, {"Eigenschaften", "Eigenschaften"},
+        {"Eigenschaften aus Tabelle", "EigenschaftenAusTabelle"}, {"Stückliste Einfügen", "StueckListeEin"},
+        {"DokumentPath", "DokumentPath"}, {"Speichern Schliessen Öffnen", "SpeichernSchliessenOffnen"},
+        {"Anzeigestatus Normteile", "AnzeigestatusNormteile"}, {"Bohrungsassistent Farbe", "BohrungsassistentFarbe"},
+        {"Bohrungsassistent Farbe Löschen", "BohrungsassistentFarbeLoeschen"}, {"Zeichnung Erstellung", "ZeichnungAusModell"},
+        {"SpeichernAlsNeu", "SpeichernAlsNeu"}, {"Anzeigestatus sortieren", "AnzeigestatusSort"},
+        {"ExcludeFromCutList", "ExcludeFromCutListe"}, {"BlechStepSave", "BlechStepSave"}}
+
+    ''' <summary>
+    ''' Runs a chain as the dispatcher does behind the expiry check: reads the active document,
+    ''' takes the chain's scope, gathers it with GetBereich for a drawing, then calls each command
+    ''' (in Sort order) with the options read back by ArrayFillAlles, and lets go of the host.
+    ''' </summary>
+    Public Sub RunChain(ChainName As String)
+        Const conn = "Data Source=NestSwData.db;Version=3"
+        Me.Call("ActivatedDoc", Status)
+        SetField("strBereichPub", Me.Call("WertStrAuslesen", conn, "tblMakroKette", "MakroKetteName", ChainName, "-x-", "-x-", "Bereich"))
+        If CInt(Field("ActDocTyp")) = 3 Then
+            SetField("IswDrawing", Field("IswModel"))
+            SetField("objSelObj", Nothing)
+            SetField("lngSelectedType", Nothing)
+            Me.Call("GetBereich")
+        End If
+        For Each row In Rows("SELECT CommandName, MacCom FROM tblMakroKetteCommand WHERE MakroKetteName = '" & ChainName & "' ORDER BY Sort")
+            Dim opt = Function(column As String) Me.Call("ArrayFillAlles", conn, "tblMakroKetteCommandEnum", column, "MaccComm", CStr(row(1)), "-x-", "-x-", "ID")
+            Me.Call(Commands(CStr(row(0))), opt("Enum"), opt("EnumWert"), opt("EnumBool"))
+        Next
+        SetField("strBereichPub", Nothing)
+        SetField("ArrViews", Nothing)
+        SetField("strBlatt", Nothing)
+        Me.Call("SolidWorksSetNothing")
+    End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         DialogTimer.Stop()
