@@ -4,21 +4,24 @@ Public Class StartTests
     <Fact>
     Public Sub WindowOpensWithMenusAndChainButtonsInTheirGroups()
         Using h As New Harness(Show:=False)
-            h.Call("MakroKetteSave", 0, "Teil Kette", "Yes", "No", "No", "Selected", "0")
-            h.Call("MakroKetteSave", 0, "Zeichnung Kette", "No", "No", "Yes", "Blatt", "0")
+            h.Call("MakroKetteSave", 0L, "Teil Kette", "Yes", "No", "No", "Selected", "0")
+            Dim zeichnung = h.NewChain("Zeichnung Struktur", "Blatt")
+            h.Call("MakroKetteSave", 0L, "Baugruppe Kette", "No", "Yes", "No", "Dokument", "0")
             h.Form.Show()
             Application.DoEvents()
 
             Assert.Equal(12, h.Form.MainMenuStrip.Items.Count)
             Assert.Contains("Espire Date: 6/2025", h.Form.Text)
-            Dim teil = h.Find(Of FlowLayoutPanel)("FlpTeil")
-            Assert.Equal(1, teil.Controls.Count)
-            Dim ids = h.Rows("SELECT ID, MakroKetteName FROM tblMakroKette ORDER BY ID")
-            Assert.Equal(2, ids.Count)
-            Dim button = teil.Controls(0)
-            Assert.Contains("Teil Kette", button.Text)
-            Assert.Contains("Selected", CType(h.Field("_ToolTip1"), ToolTip).GetToolTip(button))
-            Assert.NotNull(h.Status)
+            Dim tips = CType(h.Field("_ToolTip1"), ToolTip)
+            Dim teil = h.Find(Of FlowLayoutPanel)("FlpTeil").Controls.Cast(Of Button).Single()
+            Assert.Equal("Teil Kette", teil.Text)
+            Assert.StartsWith("Bereich = Selected Keine MakroKette-Command Enumeration", tips.GetToolTip(teil))
+            Assert.Equal("Baugruppe Kette", h.Find(Of FlowLayoutPanel)("FlpBg").Controls.Cast(Of Button).Single().Text)
+            ' A chain for all three document types stands in the group "FlpZeiTeil", its options in the tooltip.
+            Dim alle = h.Find(Of Button)(zeichnung)
+            Assert.Equal("FlpZeiTeil", alle.Parent.Name)
+            Assert.Contains("Bereich = Blatt" & vbCrLf & "Zeichnung Struktur  -  ", tips.GetToolTip(alle))
+            Assert.Same(h.Status.Parent, h.Form.Controls("flpNestSw"))
         End Using
     End Sub
 
