@@ -126,10 +126,19 @@ Public Class Harness
     End Sub
 
     ''' <summary>"Makros Erstellen > Erweiterte Makros", answered Yes: the preset chains.</summary>
+    ''' The program builds them once per test run; later calls take a copy of that database.
     Public Sub BuildPresets()
-        Answer(DialogResult.Yes)
-        Me.Call("ErweiterteMakrosErstellen")
+        If PresetDatabase Is Nothing Then
+            Answer(DialogResult.Yes)
+            Me.Call("ErweiterteMakrosErstellen")
+            PresetDatabase = Path.Combine(Path.GetTempPath(), "NestSwPresets" & Guid.NewGuid().ToString("N") & ".db")
+            File.Copy("NestSwData.db", PresetDatabase)
+        Else
+            File.Copy(PresetDatabase, "NestSwData.db", True)
+        End If
     End Sub
+
+    Private Shared PresetDatabase As String
 
     ''' <summary>The name ("MakroKette n") of the chain with this text.</summary>
     Public Function Chain(Text As String) As String
