@@ -125,8 +125,8 @@ Public Class Harness
         SetField("SolidWorksDa", True)
     End Sub
 
-    ''' <summary>"Makros Erstellen > Erweiterte Makros", answered Yes: the preset chains.</summary>
-    ''' The program builds them once per test run; later calls take a copy of that database.
+    ''' <summary>"Makros Erstellen > Erweiterte Makros", answered Yes: the preset chains.
+    ''' The program builds them once per test run; later calls take a copy of that database.</summary>
     Public Sub BuildPresets()
         If PresetDatabase Is Nothing Then
             Answer(DialogResult.Yes)
