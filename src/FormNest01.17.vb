@@ -52,10 +52,7 @@ Partial Public Class FormNest01
                     Dim Cnt As Integer
                     BodyFolder = Feat.GetSpecificFeature2
                     Cnt = BodyFolder.GetBodyCount
-                    If Cnt < 1 Then
-                        Me.Cursor = Cursors.Default
-                        Exit Sub
-                    End If
+                    If Cnt < 1 Then Feat = Feat.GetNextFeature : Continue Do
 
                     lstNestSw.Items.Add("Feature name: " & Feat.Name)
                     lstNestSw.Items.Add("  Feature type: " & Feat.GetTypeName2())
@@ -246,13 +243,13 @@ Partial Public Class FormNest01
                     EigAddr = ""
 
                     If Text1 <> "0~0" Then EigAddr = Text1
-                    If Wert1 <> "0~0" Then EigAddr = EigAddr & Chr(34) & Wert1 & "@" & ArrKonf(0) & "@" & ActDocNameExt & Chr(34)
+                    If Wert1 <> "0~0" Then EigAddr = EigAddr & Chr(34) & Wert1 & "@" & ArrKonf(i) & "@" & ActDocNameExt & Chr(34)
                     If Text2 <> "0~0" Then EigAddr = EigAddr & Text2
-                    If Wert2 <> "0~0" Then EigAddr = EigAddr & Chr(34) & Wert2 & "@" & ArrKonf(0) & "@" & ActDocNameExt & Chr(34)
+                    If Wert2 <> "0~0" Then EigAddr = EigAddr & Chr(34) & Wert2 & "@" & ArrKonf(i) & "@" & ActDocNameExt & Chr(34)
                     If Text3 <> "0~0" Then EigAddr = EigAddr & Text3
-                    If Wert3 <> "0~0" Then EigAddr = EigAddr & Chr(34) & Wert3 & "@" & ArrKonf(0) & "@" & ActDocNameExt & Chr(34)
+                    If Wert3 <> "0~0" Then EigAddr = EigAddr & Chr(34) & Wert3 & "@" & ArrKonf(i) & "@" & ActDocNameExt & Chr(34)
                     If Text4 <> "0~0" Then EigAddr = EigAddr & Text4
-                    If Wert4 <> "0~0" Then EigAddr = EigAddr & Chr(34) & Wert4 & "@" & ArrKonf(0) & "@" & ActDocNameExt & Chr(34)
+                    If Wert4 <> "0~0" Then EigAddr = EigAddr & Chr(34) & Wert4 & "@" & ArrKonf(i) & "@" & ActDocNameExt & Chr(34)
 
                     lstNestSw.Items.Add("Konfiguration zu aktualisieren: " & ArrKonf(i))
                     ' The text returned by EigAdd3 is logged as the new value for configuration

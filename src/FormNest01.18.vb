@@ -377,14 +377,11 @@ Partial Public Class FormNest01
                         End If
 
 
-                        Dim intRes As Long = swCustProp.Add3(ArrEnumEigName(i), ArrEnumEigTyp(i), invWert, 0)
+                        Dim intRes As Long = swCustProp.Add3(ArrEnumEigName(i), ArrEnumEigTyp(i), invWert, 1)
                         If intRes <> 0 Then lstNestSw.Items.Add("intRes  = " & intRes & "         " & invWert)
                         Dim vnt1 As String = ""
-                        ' Get2 writes the stored value back into ArrEnumEigValue(i), so every
-                        ' later configuration starts from this stored text instead of the table
-                        ' text.
-                        swCustProp.Get2(ArrEnumEigName(i), ArrEnumEigValue(i), vnt1)
-                        lstNestSw.Items.Add("Name: " & ArrEnumEigName(i) & "    Value: " & ArrEnumEigValue(i) & "    Resolved value: " & vnt1)
+                        swCustProp.Get2(ArrEnumEigName(i), invWert, vnt1)
+                        lstNestSw.Items.Add("Name: " & ArrEnumEigName(i) & "    Value: " & invWert & "    Resolved value: " & vnt1)
                     Else                                                          '### nicht überschreiben          
 
                         bb = False
@@ -414,8 +411,8 @@ Partial Public Class FormNest01
                             If intRes <> 0 Then lstNestSw.Items.Add("intRes  = " & intRes & "         " & invWert)
 
                             Dim vnt1 As String = ""
-                            swCustProp.Get2(ArrEnumEigName(i), ArrEnumEigValue(i), vnt1)
-                            lstNestSw.Items.Add("Name: " & ArrEnumEigName(i) & "    Value: " & ArrEnumEigValue(i) & "    Resolved value: " & vnt1)
+                            swCustProp.Get2(ArrEnumEigName(i), invWert, vnt1)
+                            lstNestSw.Items.Add("Name: " & ArrEnumEigName(i) & "    Value: " & invWert & "    Resolved value: " & vnt1)
 
                         End If
                         ' ------------------------------------------------------------------
