@@ -138,15 +138,15 @@ Partial Public Class FormNest01
                     lstNestSw.Items.Clear()
                     ' Deletion runs from the inside out: enum rows first, then commands, then the
                     ' chain. Enum rows are matched by pattern because their MaccComm value starts
-                    ' with the chain name.
+                    ' with the chain name and "÷".
                     lstNestSw.Items.Add("Gelöscht from tblMakroKetteCommandEnum :  " &
-                                        DeleteFromTableLike("tblMakroKetteCommandEnum", "MaccComm", MakroKetteName,
+                                        DeleteFromTableLike("tblMakroKetteCommandEnum", "MaccComm", MakroKetteName & "÷",
                                                             ConnString))
                     lstNestSw.Items.Add("Gelöscht from tblMakroKetteCommand :  " &
                                         DeleteFromTable("tblMakroKetteCommand", "MakroKetteName", MakroKetteName,
                                                         ConnString))
                     lstNestSw.Items.Add("Gelöscht from tblMakroKette :  " &
-                                        DeleteFromTableLike("tblMakroKette", "MakroKetteName", MakroKetteName,
+                                        DeleteFromTable("tblMakroKette", "MakroKetteName", MakroKetteName,
                                                             ConnString))
                     lstNestSw.Items.Add("  ")
                     lstNestSw.SelectedIndex = lstNestSw.Items.Count - 1

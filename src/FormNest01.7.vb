@@ -189,9 +189,9 @@ Partial Public Class FormNest01
                     Dim SldAsm As String = IDMK.Text
                     IDMK = CType(MKID.Controls.Find("SldDrw", True)(0), TextBox)
                     Dim SldDrw As String = IDMK.Text
-                    ' Fields 2 to 6 come from the panel text boxes, and the old field 6 moves to
-                    ' the end as field 7, so the node text needs at least seven fields.
-                    TreeViewMKPub.SelectedNode.Text = arrText(0) & "÷" & arrText(1) & "÷" & MakroKetteText & "÷" & Bereich & "÷" & SldPrt & "÷" & SldAsm & "÷" & SldDrw & "÷" & arrText(6)
+                    ' Fields 2 to 6 come from the panel text boxes, and the old field 7 (Nutzung)
+                    ' is kept, so the node text needs at least eight fields.
+                    TreeViewMKPub.SelectedNode.Text = arrText(0) & "÷" & arrText(1) & "÷" & MakroKetteText & "÷" & Bereich & "÷" & SldPrt & "÷" & SldAsm & "÷" & SldDrw & "÷" & arrText(7)
                 Case "Bereich1", "Bereich2", "Bereich3", "Bereich4"
                     Dim textBoxesA As Array = flpNestSw.Controls.Find("FlpMakroKette", True)
                     Dim MKID As FlowLayoutPanel = CType(textBoxesA(0), FlowLayoutPanel)
@@ -217,7 +217,7 @@ Partial Public Class FormNest01
                     Dim SldAsm As String = IDMK.Text
                     IDMK = CType(MKID.Controls.Find("SldDrw", True)(0), TextBox)
                     Dim SldDrw As String = IDMK.Text
-                    TreeViewMKPub.SelectedNode.Text = arrText(0) & "÷" & arrText(1) & "÷" & MakroKetteText & "÷" & Bereich & "÷" & SldPrt & "÷" & SldAsm & "÷" & SldDrw & "÷" & arrText(6)
+                    TreeViewMKPub.SelectedNode.Text = arrText(0) & "÷" & arrText(1) & "÷" & MakroKetteText & "÷" & Bereich & "÷" & SldPrt & "÷" & SldAsm & "÷" & SldDrw & "÷" & arrText(7)
                 Case "Sort"
                     Dim textBoxesA As Array = flpNestSw.Controls.Find("FlpMakroKette", True)
                     Dim MKID As FlowLayoutPanel = CType(textBoxesA(0), FlowLayoutPanel)
@@ -260,7 +260,7 @@ Partial Public Class FormNest01
                             TextUpdateId(ConnString, "tblMakroKetteCommandEnum", IdTab, "EnumWert", ObjTxt)
                             TreeViewMKPub.SelectedNode.Text = arrText(0) & "÷" & arrText(1) & "÷" & arrText(2) & "÷" & arrText(3) & "÷" & arrText(4) & "÷" & arrText(5) & "÷" & ObjTxt & "÷ +"
 
-                        Case "Welle", "Bohrung", "Pos-X", "Pos-Y", "TableTemplate", "AnchorX", "AnchorY", "Blatt Vorlage", "Min Wert", "Max Wert", "Blattname", "Vorlage Teil", "Vorlage Blech", "Vorlage Bg ohne Bearbeitung", "Vorlage Bg mit Bearbeitung", "Export unterordner"
+                        Case "Welle", "Bohrung", "Pos-X", "Pos-Y", "TableTemplate", "AnchorX", "AnchorY", "Blatt Vorlage", "Min Wert", "Max Wert", "Blattname", "Vorlage Teil", "Vorlage Blech", "Vorlage Bg ohne Bearbeitung", "Vorlage Bg mit Bearbeitung", "Export Unterordner"
                             TextUpdateId(ConnString, "tblMakroKetteCommandEnum", IdTab, "EnumWert", ObjTxt)
                             TreeViewMKPub.SelectedNode.Text = arrText(0) & "÷" & arrText(1) & "÷" & arrText(2) & "÷" & arrText(3) & "÷" & arrText(4) & "÷" & arrText(5) & "÷" & ObjTxt & "÷ +"
 

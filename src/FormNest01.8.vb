@@ -89,7 +89,7 @@ Partial Public Class FormNest01
                     strFormularTextEnum = "Hier Link zu Zeichnungsvorlage von Baugruppen .DRWDOT"
                 Case "Vorlage Bg mit Bearbeitung"
                     strFormularTextEnum = "Hier Link zu Zeichnungsvorlage von Baugruppen mit Bearbeitung .DRWDOT"
-                Case "Export unterordner"
+                Case "Export Unterordner"
                     strFormularTextEnum = "Unterordner eingeben"
 
             End Select

@@ -499,9 +499,9 @@ Partial Public Class FormNest01
 
     Private Sub CommNameArray(ByRef CommandNameArr() As String)
         Try
-            ' ByRef is needed because ReDim builds a new 25-element array (0 to 24), and only
+            ' ByRef is needed because ReDim builds a new 26-element array (0 to 25), and only
             ' through ByRef does that array reach the caller's field.
-            ReDim Preserve CommandNameArr(24)
+            ReDim Preserve CommandNameArr(25)
 
             CommandNameArr(0) = "Anmerkungen bearbeiten"
             CommandNameArr(1) = "Tangentiale Kante"
@@ -528,6 +528,7 @@ Partial Public Class FormNest01
             CommandNameArr(22) = "DokumentPath"
             CommandNameArr(23) = "SpeichernAlsNeu"
             CommandNameArr(24) = "Anzeigestatus sortieren"
+            CommandNameArr(25) = "BlechStepSave"
             ' The sort uses the current culture's string order, so positions differ from the
             ' listing above and may change with the culture.
             Array.Sort(CommandNameArr)
