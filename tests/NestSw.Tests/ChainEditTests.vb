@@ -51,6 +51,11 @@ Public Class ChainEditTests
         Return CLng(h.Rows(Sql).Single()(0))
     End Function
 
+    ''' <summary>Rows of the chain, command and option tables, as "chains/commands/options".</summary>
+    Private Shared Function Sizes(h As Harness) As String
+        Return String.Join("/", {"tblMakroKette", "tblMakroKetteCommand", "tblMakroKetteCommandEnum"}.Select(Function(t) Count(h, "SELECT count(*) FROM " & t)))
+    End Function
+
     ''' <summary>A chain made by the program's own code holding these commands with their default options.</summary>
     Private Shared Function ChainWith(h As Harness, Nutzung As String, ParamArray Commands As String()) As String
         h.Call("MakroKetteSave", 0L, "Kette", "Yes", "No", "Yes", "Blatt", Nutzung)
@@ -120,21 +125,18 @@ Public Class ChainEditTests
                 Assert.Equal("Keine Änderungen!", CStr(h.Status.Items(h.Status.Items.Count - 1)))
             Next
             Assert.Equal(2, h.Dialogs.Count)
-            Assert.Equal(1, Count(h, "SELECT count(*) FROM tblMakroKette"))
-            Assert.Equal(1, Count(h, "SELECT count(*) FROM tblMakroKetteCommand"))
-            Assert.Equal(3, Count(h, "SELECT count(*) FROM tblMakroKetteCommandEnum"))
+            Assert.Equal("1/1/3", Sizes(h))
         End Using
     End Sub
 
     <Fact>
     Public Sub RemoveRefusesChainNameNotEndingInItsId()
         Using h As New Harness()
-            Dim name = ChainWith(h, "0", "Bemassung Pfeile Typ")
+            ChainWith(h, "0", "Bemassung Pfeile Typ")
             ' A button left from a chain that is gone: its name finds no ID.
             ChainMenu(h, "MakroKette 7", "Makro entfernen")
             Assert.Equal({"Kein MakroKette ausgewählt!!!"}, h.Dialogs.Select(Function(d) d.Split({": "}, StringSplitOptions.None).Last()))
-            Assert.Equal(1, Count(h, "SELECT count(*) FROM tblMakroKette"))
-            Assert.Equal(3, Count(h, "SELECT count(*) FROM tblMakroKetteCommandEnum"))
+            Assert.Equal("1/1/3", Sizes(h))
         End Using
     End Sub
 
@@ -280,15 +282,13 @@ Public Class ChainEditTests
             TreeMenu(h, Tree(h).Nodes(0), "MakroKette duplizieren")
             Dim copy = CStr(h.Field("MakroKetteNamePub"))
             Assert.NotEqual(name, copy)
-            Assert.Equal(2, Count(h, "SELECT count(*) FROM tblMakroKette"))
-            Assert.Equal(6, Count(h, "SELECT count(*) FROM tblMakroKetteCommandEnum"))
+            Assert.Equal("2/2/6", Sizes(h))
 
             ChainMenu(h, copy, "Makro anpassen")
             h.Answer(DialogResult.Yes)
             TreeMenu(h, Tree(h).Nodes(0), "MakroKette löschen")
             Assert.Equal({name}, h.Rows("SELECT MakroKetteName FROM tblMakroKette").Select(Function(r) CStr(r(0))))
-            Assert.Equal(3, Count(h, "SELECT count(*) FROM tblMakroKetteCommandEnum"))
-            Assert.Equal(1, Count(h, "SELECT count(*) FROM tblMakroKetteCommand"))
+            Assert.Equal("1/1/3", Sizes(h))
         End Using
     End Sub
 
