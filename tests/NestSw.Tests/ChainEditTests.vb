@@ -67,6 +67,13 @@ Public Class ChainEditTests
         Return name
     End Function
 
+    ''' <summary>Such a chain, opened in the tree editor by "Makro anpassen".</summary>
+    Private Shared Function Edit(h As Harness, ParamArray Commands As String()) As String
+        Dim name = ChainWith(h, "0", Commands)
+        ChainMenu(h, name, "Makro anpassen")
+        Return name
+    End Function
+
     ' ---------------------------------------------------------------- J15 chain right-click menu
 
     <Fact>
@@ -177,8 +184,7 @@ Public Class ChainEditTests
     <Fact>
     Public Sub CommandSortChangeIsStoredAndReordersTree()
         Using h As New Harness()
-            Dim name = ChainWith(h, "0", "Bemassung Text", "Bemassung Pfeile Typ")
-            ChainMenu(h, name, "Makro anpassen")
+            Edit(h, "Bemassung Text", "Bemassung Pfeile Typ")
             Dim second = Tree(h).Nodes(0).Nodes(1)
             Assert.Contains("÷Bemassung Pfeile Typ÷", second.Text)
             SelectNode(h, second)
@@ -194,8 +200,7 @@ Public Class ChainEditTests
     <Fact>
     Public Sub OptionNodeStoresChoiceAndFreeTextAndRefusesSeparators()
         Using h As New Harness()
-            Dim name = ChainWith(h, "0", "BlechStepSave")
-            ChainMenu(h, name, "Makro anpassen")
+            Edit(h, "BlechStepSave")
             Dim command = Tree(h).Nodes(0).Nodes(0)
             Dim optionNode = Function(o As String) command.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text.Split("÷"c)(5) = o)
             Dim stored = Function(o As String) CStr(h.Rows("SELECT EnumWert FROM tblMakroKetteCommandEnum WHERE Enum = '" & o & "'").Single()(0))
@@ -239,8 +244,7 @@ Public Class ChainEditTests
     <Fact>
     Public Sub TreeMenuInsertsCommandFromListAtEndWithDefaultOptions()
         Using h As New Harness()
-            Dim name = ChainWith(h, "0", "Bemassung Text")
-            ChainMenu(h, name, "Makro anpassen")
+            Dim name = Edit(h, "Bemassung Text")
             Dim entries = TreeMenu(h, Tree(h).Nodes(0), "Befehl einfügen")
             Assert.Equal({"MakroKette duplizieren", "MakroKette löschen", "Befehl einfügen", "Expand MakroKette", "Expand Alles"}, entries)
             Dim list = h.Find(Of ListBox)("LstBefehls")
@@ -262,8 +266,7 @@ Public Class ChainEditTests
     <Fact>
     Public Sub TreeMenuDeletesShownCommandAndItsOptions()
         Using h As New Harness()
-            Dim name = ChainWith(h, "0", "Bemassung Text", "Bemassung Pfeile Typ")
-            ChainMenu(h, name, "Makro anpassen")
+            Edit(h, "Bemassung Text", "Bemassung Pfeile Typ")
             Dim entries = TreeMenu(h, Tree(h).Nodes(0).Nodes(0), "Befehl löschen")
             Assert.Equal({"Befehl duplizieren", "Befehl löschen", "Expand Befehl", "Expand Alles"}, entries)
 
@@ -277,8 +280,7 @@ Public Class ChainEditTests
     <Fact>
     Public Sub TreeMenuDuplicatesAndDeletesChain()
         Using h As New Harness()
-            Dim name = ChainWith(h, "0", "Bemassung Pfeile Typ")
-            ChainMenu(h, name, "Makro anpassen")
+            Dim name = Edit(h, "Bemassung Pfeile Typ")
             TreeMenu(h, Tree(h).Nodes(0), "MakroKette duplizieren")
             Dim copy = CStr(h.Field("MakroKetteNamePub"))
             Assert.NotEqual(name, copy)
@@ -295,8 +297,7 @@ Public Class ChainEditTests
     <Fact>
     Public Sub TreeMenuExpandsAndCollapsesNodes()
         Using h As New Harness()
-            Dim name = ChainWith(h, "0", "Bemassung Text", "Bemassung Pfeile Typ")
-            ChainMenu(h, name, "Makro anpassen")
+            Edit(h, "Bemassung Text", "Bemassung Pfeile Typ")
             Dim root = Tree(h).Nodes(0)
             Dim optionNode = root.Nodes(1).Nodes(0)
             Assert.Equal({"Schrumpfen", "Schrumpfen Alles"}, TreeMenu(h, optionNode, "Schrumpfen Alles"))
