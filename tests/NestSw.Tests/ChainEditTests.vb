@@ -26,7 +26,7 @@ Public Class ChainEditTests
         Raise(tree, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 0, 0, 0))
         Dim menu = CType(h.Field("_ContextMenuStripTree"), ContextMenuStrip)
         Dim entries = menu.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray()
-        If Entry IsNot Nothing Then Raise(menu, "OnItemClicked", New ToolStripItemClickedEventArgs(menu.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = Entry)))
+        Raise(menu, "OnItemClicked", New ToolStripItemClickedEventArgs(menu.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = Entry)))
         menu.Close()
         Return entries
     End Function
