@@ -275,7 +275,7 @@ Partial Public Class FormNest01
                         If strCommandName(i) = "Bohrungsassistent Farbe Löschen" Then BohrungsassistentFarbeLoeschen(ArrEnumName, ArrEnumWert, ArrEnumBool)
                         If strCommandName(i) = "Speichern Schliessen Öffnen" Then SpeichernSchliessenOffnen(ArrEnumName, ArrEnumWert, ArrEnumBool)
                         If strCommandName(i) = "Zeichnung Erstellung" Then ZeichnungAusModell(ArrEnumName, ArrEnumWert, ArrEnumBool)
-                        If strCommandName(i) = "SpeichernAlsNue" Then SpeichernAlsNeu(ArrEnumName, ArrEnumWert, ArrEnumBool)
+                        If strCommandName(i) = "SpeichernAlsNeu" Then SpeichernAlsNeu(ArrEnumName, ArrEnumWert, ArrEnumBool)
                         If strCommandName(i) = "DokumentPath" Then DokumentPath(ArrEnumName, ArrEnumWert, ArrEnumBool)
                         If strCommandName(i) = "Anzeigestatus sortieren" Then AnzeigestatusSort(ArrEnumName, ArrEnumWert, ArrEnumBool)
                     Next

@@ -400,7 +400,7 @@ Partial Public Class FormNest01
                 lstNestSw.Items.Add("  **********************   Abgebrochen !!!   *****************************  ")
                 lstNestSw.Items.Add("")
                 lstNestSw.SelectedIndex = lstNestSw.Items.Count - 1
-
+                Exit Sub
             End If
             ' Only the exact text "True" turns on a step.
             If strSpeichern = "True" Then

@@ -71,7 +71,7 @@ Partial Public Class FormNest01
 
             ' Opening the drawing makes it the active document, so the model is brought back to
             ' the front before it is saved.
-            swApp.ActivateDoc(ActDocName)
+            swApp.ActivateDoc(AktDocPfadName)
 
             If IswModel.Save3(512, intDocOpenErrors, intDocOpenWarnings) = False Then
                 lstNestSw.Items.Add("Dokument ist nicht gespeichert !    " & AktDocPfadName)

@@ -328,8 +328,9 @@ Namespace SolidWorks.Interop.sldworks
             Return True
         End Function
 
+        ''' <summary>Saves at the document's path; a read-only document only with option 512, as SpeichernAlsNeu saves them.</summary>
         Public Function Save3(Options As Integer, ByRef Errors As Integer, ByRef Warnings As Integer) As Boolean
-            Dim ok = Not ReadOnlyFlag AndAlso SaveTo(PathName)
+            Dim ok = (Not ReadOnlyFlag OrElse (Options And 512) <> 0) AndAlso SaveTo(PathName)
             Errors = If(ok, 0, 1)
             Return ok
         End Function
