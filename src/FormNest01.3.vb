@@ -40,8 +40,8 @@ Partial Public Class FormNest01
                     If EinReset = vbNo Then
                         Exit Sub
                     End If
-                    ' The defaults are only assigned to setTing here. Unlike the grid and screen
-                    ' cases, this case has no setTing.Save() call of its own.
+                    ' The defaults are assigned to setTing and saved at the end, as in the grid and
+                    ' screen cases.
                     setTing.VorlageA0 = "MyApp\SwVorlage\a0 - din.slddrt"
                     setTing.VorlageA1 = "MyApp\SwVorlage\a1 - din.slddrt"
                     setTing.VorlageA2 = "MyApp\SwVorlage\a2 - din.slddrt"
@@ -88,6 +88,7 @@ Partial Public Class FormNest01
                     setTing.DrwDotBlech = "MyApp\SwVorlage\TeilMitBig.DRWDOT"
                     setTing.DrwDotBg = "MyApp\SwVorlage\BgOhneBe.DRWDOT"
                     setTing.DrwDotBgMitBearbeitung = "MyApp\SwVorlage\BgMitBe.DRWDOT"
+                    setTing.Save()
 
                 Case "TsddBlattFormate"
                     ' Each row is a caption box at one fifth of the panel width beside a value box

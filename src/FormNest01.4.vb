@@ -227,6 +227,16 @@ Partial Public Class FormNest01
     End Sub
 
     Private Sub SettSaveListBox(ByVal sender As Object, ByVal e As System.EventArgs)
+        Try
+            Dim LstBox As ListBox = sender
+            setTing.MakroSort = LstBox.SelectedItem.ToString
+            lstNestSw.Items.Add("Einstellung: MakroSort ist geändert zu: " & setTing.MakroSort)
+            setTing.Save()
+            lstNestSw.Items.Add("")
+            lstNestSw.SelectedIndex = lstNestSw.Items.Count - 1
+        Catch ex As Exception
+            MessageBox.Show("SettSaveListBox: " & ex.Message)
+        End Try
     End Sub
 
 End Class

@@ -75,6 +75,7 @@ Partial Class FormNest01
         Me.Controls.Add(Me.flpNestSw)
         Me.Controls.Add(Me.MenuStripMakroKette)
         Me.MainMenuStrip = Me.MenuStripMakroKette
+        Me.KeyPreview = True
         Me.Margin = New System.Windows.Forms.Padding(4)
         Me.Name = "FormNest01"
         Me.Text = "Nest01"

@@ -26,7 +26,13 @@ Public Class Harness
         Environment.CurrentDirectory = Folder
         DialogTimer.Start()
         Form = New FormNest01()
-        CType(Field("setTing"), Global.System.Configuration.ApplicationSettingsBase).Reset()
+        ' Under Mono, Reset and Save write settings still at their defaults as empty, so every
+        ' default is assigned and saved: each test starts from the defaults, also in a new instance.
+        Dim settings = CType(Field("setTing"), Global.System.Configuration.ApplicationSettingsBase)
+        For Each p As Global.System.Configuration.SettingsProperty In settings.Properties
+            settings(p.Name) = Convert.ChangeType(p.DefaultValue, p.PropertyType)
+        Next
+        settings.Save()
         If Show Then
             Form.Show()
             Application.DoEvents()
