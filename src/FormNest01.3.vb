@@ -38,6 +38,7 @@ Partial Public Class FormNest01
                     ' been replaced by the empty flpTeil at that point.
                     Dim EinReset = MsgBox("Alle vorhandene Einstellungen löschen und Standard Einstellungen einfügen?", MsgBoxStyle.YesNo)
                     If EinReset = vbNo Then
+                        Cursor = Cursors.Default
                         Exit Sub
                     End If
                     ' The defaults are assigned to setTing and saved at the end, as in the grid and
@@ -316,6 +317,7 @@ Partial Public Class FormNest01
                     ' replaced by the empty flpTeil at that point.
                     Dim result = MsgBox("Alle vorhandene Makros löschen und Grundmakros erstellen?", MsgBoxStyle.YesNo)
                     If result = vbNo Then
+                        Cursor = Cursors.Default
                         Exit Sub
                     End If
                     ' The three macro tables are emptied before the base chains are written, so
@@ -509,8 +511,8 @@ Partial Public Class FormNest01
                     Exit Select
                 End Select
 
-                ' The status list is built only while lstNestSw is Nothing. Later clicks reuse the
-                ' same list object and only add lines to it.
+                ' The status list is built only while lstNestSw is Nothing. Later clicks put the
+                ' same list object back below the view and only add lines to it.
                 If IsNothing(lstNestSw) = True Then
                     Dim LST As New ListBox
                     flpNestSw.Controls.Add(LST)
@@ -520,6 +522,8 @@ Partial Public Class FormNest01
                     ' The 0.25 here and the 0.7 for flpTeil leave about 5% of flpNestSw free. For
                     ' example, a height of 800 gives 560 for flpTeil and 200 for the list.
                     LST.Height = flpNestSw.Height * 0.25
+                Else
+                    flpNestSw.Controls.Add(lstNestSw)
                 End If
 
                 ' A blank line is added and selected on every click so the list scrolls to its

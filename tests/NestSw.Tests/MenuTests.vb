@@ -105,6 +105,7 @@ Public Class MenuTests
             Dim name = h.NewChain("DokumentPath", "Dokument")
             h.Answer(DialogResult.No)
             h.ClickMenu("TsmBasicMakros", "TsdGrundMakros")
+            Assert.Equal(Cursors.Default, h.Form.Cursor)
             Assert.Equal(name, h.Rows("SELECT MakroKetteName FROM tblMakroKette").Single()(0))
             Assert.Single(h.Rows("SELECT ID FROM tblMakroKetteCommand"))
 
@@ -175,6 +176,7 @@ Public Class MenuTests
             Dim edited As New List(Of String)
             For Each view In {"TsddBlattFormate", "TsddZeichnungVorlage", "TsddStuecklisteVorlage", "TsddEigTblA", "TsddEigTblB", "TsddEigTblC"}
                 h.ClickMenu("TsmEinstellungen", view)
+                Assert.Same(h.Find(Of FlowLayoutPanel)("flpNestSw"), h.Status.Parent)
                 For Each box In h.Find(Of FlowLayoutPanel)("FlpTeil").Controls.OfType(Of TextBox)().Where(Function(b) b.Enabled)
                     Dim setting = Boxes(box.Name)
                     Assert.Equal("alt " & setting, box.Text)
@@ -198,6 +200,7 @@ Public Class MenuTests
             Settings(h).Save()
             h.Answer(DialogResult.No)
             h.ClickMenu("TsmEinstellungen", "TsddEinReset")
+            Assert.Equal(Cursors.Default, h.Form.Cursor)
             Assert.Equal("eigene", Settings(h)("VorlageA0"))
 
             h.Answer(DialogResult.Yes)
