@@ -298,8 +298,9 @@ Public Class MenuTests
     End Sub
 
     ''' <summary>
-    ''' The key goes to the status list, which holds the focus at start, as a key press does. Application.Exit asks every form to
-    ''' close; the test sees that request and cancels it, so the test run goes on.
+    ''' The key goes to the status list, which holds the focus at start, as a key press does.
+    ''' Application.Exit asks every form to close; the test sees that request and cancels it, so the
+    ''' test run goes on.
     ''' </summary>
     <Fact>
     Public Sub EscapeAsksAndExitsOnYesOnly()
