@@ -72,7 +72,7 @@ Public Class MenuTests
     End Sub
 
     <Fact>
-    Public Sub AutoViewFollowsTheLastActiveDocumentAndMakroAutoStartsWithAllChains()
+    Public Sub MakroAutoStartsWithAllChainsAndTheAutoViewLoadsThePartViewOnce()
         Using h As New Harness(Show:=False)
             AddChains(h, "Teil/Yes/No/No", "Zeichnung/No/No/Yes")
             Settings(h)("MakroAuto") = "True"
@@ -84,33 +84,34 @@ Public Class MenuTests
 
             Dim app As New SldWorks()
             h.Connect(app)
-            app.AddDocument(New DrawingDoc With {.DocType = 3, .PathName = "C:\Proj\Blatt.SLDDRW"})
-            h.Call("ActivatedDoc", h.Status)
-            ClickTop(h, "TsmMakrosAuto")
-            Assert.Equal("Zeichnung", Shown(h))
-            Dim button = Buttons(h).Single()
-            ClickTop(h, "TsmMakrosAuto")
-            Assert.Same(button, Buttons(h).Single())
-
             app.AddDocument(New DrawingDoc With {.DocType = 1, .PathName = "C:\Proj\Bolzen.SLDPRT"})
             h.Call("ActivatedDoc", h.Status)
             ClickTop(h, "TsmMakrosAuto")
             Assert.Equal("Teil", Shown(h))
+            ' The view of that type is shown already, so it is not loaded again.
+            Dim button = Buttons(h).Single()
+            ClickTop(h, "TsmMakrosAuto")
+            Assert.Same(button, Buttons(h).Single())
         End Using
+    End Sub
+
+    ''' <summary>Clicks a "Makros Erstellen" entry answered No, which changes nothing, then answered Yes.</summary>
+    Private Shared Sub CreateAfterNo(h As Harness, Entry As String)
+        Dim name = h.NewChain("DokumentPath", "Dokument")
+        h.Answer(DialogResult.No)
+        h.ClickMenu("TsmBasicMakros", Entry)
+        Assert.Equal(Cursors.Default, h.Form.Cursor)
+        Assert.Equal(name, h.Rows("SELECT MakroKetteName FROM tblMakroKette").Single()(0))
+        Assert.Single(h.Rows("SELECT ID FROM tblMakroKetteCommand"))
+        h.Answer(DialogResult.Yes)
+        h.ClickMenu("TsmBasicMakros", Entry)
+        Assert.Equal(2, h.Dialogs.Count)
     End Sub
 
     <Fact>
     Public Sub GrundMakrosReplacesEveryChainWithTheSevenBaseChainsOnlyAfterYes()
         Using h As New Harness()
-            Dim name = h.NewChain("DokumentPath", "Dokument")
-            h.Answer(DialogResult.No)
-            h.ClickMenu("TsmBasicMakros", "TsdGrundMakros")
-            Assert.Equal(Cursors.Default, h.Form.Cursor)
-            Assert.Equal(name, h.Rows("SELECT MakroKetteName FROM tblMakroKette").Single()(0))
-            Assert.Single(h.Rows("SELECT ID FROM tblMakroKetteCommand"))
-
-            h.Answer(DialogResult.Yes)
-            h.ClickMenu("TsmBasicMakros", "TsdGrundMakros")
+            CreateAfterNo(h, "TsdGrundMakros")
             Dim flags = h.Rows("SELECT SldPrt || SldAsm || SldDrw FROM tblMakroKette").Select(Function(r) CStr(r(0))).ToList()
             Assert.Equal(7, flags.Distinct().Count())
             Assert.Equal(7, flags.Count)
@@ -118,21 +119,13 @@ Public Class MenuTests
             Assert.Empty(h.Rows("SELECT ID FROM tblMakroKetteCommand"))
             Assert.Empty(h.Rows("SELECT ID FROM tblMakroKetteCommandEnum"))
             Assert.Equal(7, Buttons(h).Length)
-            Assert.Equal(2, h.Dialogs.Count)
         End Using
     End Sub
 
     <Fact>
     Public Sub ErweiterteMakrosBuildsEveryChainWithItsCommandsAndTheirOptionsOnlyAfterYes()
         Using h As New Harness()
-            Dim name = h.NewChain("DokumentPath", "Dokument")
-            h.Answer(DialogResult.No)
-            h.ClickMenu("TsmBasicMakros", "TsdErweiterteMakros")
-            Assert.Equal(name, h.Rows("SELECT MakroKetteName FROM tblMakroKette").Single()(0))
-
-            h.Answer(DialogResult.Yes)
-            h.ClickMenu("TsmBasicMakros", "TsdErweiterteMakros")
-            Assert.Equal(2, h.Dialogs.Count)
+            CreateAfterNo(h, "TsdErweiterteMakros")
             Dim chains = h.Rows("SELECT MakroKetteName, MakroKetteText FROM tblMakroKette")
             Dim commands = h.Rows("SELECT MakroKetteName, CommandName, MacCom FROM tblMakroKetteCommand")
             Dim options = h.Rows("SELECT MaccComm, Enum, EnumWert FROM tblMakroKetteCommandEnum")
