@@ -38,10 +38,11 @@ Partial Public Class FormNest01
                     ' been replaced by the empty flpTeil at that point.
                     Dim EinReset = MsgBox("Alle vorhandene Einstellungen löschen und Standard Einstellungen einfügen?", MsgBoxStyle.YesNo)
                     If EinReset = vbNo Then
+                        Cursor = Cursors.Default
                         Exit Sub
                     End If
-                    ' The defaults are only assigned to setTing here. Unlike the grid and screen
-                    ' cases, this case has no setTing.Save() call of its own.
+                    ' The defaults are assigned to setTing and saved at the end, as in the grid and
+                    ' screen cases.
                     setTing.VorlageA0 = "MyApp\SwVorlage\a0 - din.slddrt"
                     setTing.VorlageA1 = "MyApp\SwVorlage\a1 - din.slddrt"
                     setTing.VorlageA2 = "MyApp\SwVorlage\a2 - din.slddrt"
@@ -88,6 +89,7 @@ Partial Public Class FormNest01
                     setTing.DrwDotBlech = "MyApp\SwVorlage\TeilMitBig.DRWDOT"
                     setTing.DrwDotBg = "MyApp\SwVorlage\BgOhneBe.DRWDOT"
                     setTing.DrwDotBgMitBearbeitung = "MyApp\SwVorlage\BgMitBe.DRWDOT"
+                    setTing.Save()
 
                 Case "TsddBlattFormate"
                     ' Each row is a caption box at one fifth of the panel width beside a value box
@@ -315,6 +317,7 @@ Partial Public Class FormNest01
                     ' replaced by the empty flpTeil at that point.
                     Dim result = MsgBox("Alle vorhandene Makros löschen und Grundmakros erstellen?", MsgBoxStyle.YesNo)
                     If result = vbNo Then
+                        Cursor = Cursors.Default
                         Exit Sub
                     End If
                     ' The three macro tables are emptied before the base chains are written, so
@@ -508,8 +511,8 @@ Partial Public Class FormNest01
                     Exit Select
                 End Select
 
-                ' The status list is built only while lstNestSw is Nothing. Later clicks reuse the
-                ' same list object and only add lines to it.
+                ' The status list is built only while lstNestSw is Nothing. Later clicks put the
+                ' same list object back below the view and only add lines to it.
                 If IsNothing(lstNestSw) = True Then
                     Dim LST As New ListBox
                     flpNestSw.Controls.Add(LST)
@@ -519,6 +522,8 @@ Partial Public Class FormNest01
                     ' The 0.25 here and the 0.7 for flpTeil leave about 5% of flpNestSw free. For
                     ' example, a height of 800 gives 560 for flpTeil and 200 for the list.
                     LST.Height = flpNestSw.Height * 0.25
+                Else
+                    flpNestSw.Controls.Add(lstNestSw)
                 End If
 
                 ' A blank line is added and selected on every click so the list scrolls to its
