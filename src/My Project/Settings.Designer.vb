@@ -6,6 +6,14 @@ Namespace My
     Partial Friend NotInheritable Class MySettings
         Inherits Global.System.Configuration.ApplicationSettingsBase
 
+        ''' <summary>Mono's settings store writes the values not read yet as empty, so all are set before a save.</summary>
+        Public Overrides Sub Save()
+            For Each p As Global.System.Configuration.SettingsProperty In Properties
+                Me(p.Name) = Me(p.Name)
+            Next
+            MyBase.Save()
+        End Sub
+
         <Global.System.Configuration.UserScopedSettingAttribute(),
          Global.System.Configuration.DefaultSettingValueAttribute("MyApp\SwVorlage\a0 - din.slddrt")>
         Public Property VorlageA0() As String
