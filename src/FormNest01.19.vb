@@ -472,6 +472,7 @@ Partial Public Class FormNest01
                         lstNestSw.Items.Add("views:")
 
                         sviews = eigVSheet.GetViews()
+                        If IsNothing(sviews) Then Continue For
                         For Each swViewItem In sviews
                             ViewModName = swViewItem.GetReferencedModelName
                             ViewModConfig = swViewItem.ReferencedConfiguration

@@ -59,11 +59,11 @@ Partial Public Class FormNest01
                     Dim swRefBomTable As IBomTableAnnotation
                     swRefBomTable = swSelMgr.GetSelectedObject(index)
                     swBomFeature = swRefBomTable.BomFeature
-                    ' A table selection is accepted only while strBomName still holds "-x-", the
-                    ' marker for no list chosen yet. A second table, or a list already named,
-                    ' aborts the run. The field is not reset in this method, so it keeps its value
-                    ' between calls.
-                    If strBomName <> "-x-" Then
+                    ' A table selection is accepted only while strBomName still holds "-x-" or
+                    ' Nothing, the markers for no list chosen yet. A second table, or a list already
+                    ' named, aborts the run. The field is not reset in this method, so it keeps its
+                    ' value between calls.
+                    If Not IsNothing(strBomName) AndAlso strBomName <> "-x-" Then
                         MessageBox.Show("Mehr als eine Stückliste gewählt!!!")
                         Me.Cursor = Cursors.Default
                         Exit Sub
@@ -118,7 +118,7 @@ Partial Public Class FormNest01
             lstNestSw.Items.Add("")
             lstNestSw.SelectedIndex = lstNestSw.Items.Count - 1
 
-            IswModel.EditDelete()
+            IswModel.ClearSelection2(True)
 
             ' EditRebuild3 belongs to IModelDoc2, so it is called late-bound on the drawing
             ' object.

@@ -509,6 +509,7 @@ Namespace SolidWorks.Interop.sldworks
         Public Sub New()
             TypeName = "BomFeat"
             SelType = swconst.swSelectType_e.swSelBOMFEATURES
+            SpecificFeature = Me
         End Sub
     End Class
 
