@@ -182,11 +182,11 @@ Partial Public Class FormNest01
                             ' Catch.
                             If arrNenn(i) = swWizardHoleFeatureData.Type Then
 
-                                ' "-1.-1.-1.-1" removes the colour and "0~0" leaves the feature as
+                                ' "-1.-1.-1" removes the colour and "0~0" leaves the feature as
                                 ' it is. Continue For moves on to the next enumeration entry, so a
                                 ' later entry for the same type is still applied.
                                 Select Case arrVert(i)
-                                    Case "-1.-1.-1.-1"
+                                    Case "-1.-1.-1"
                                         swFeature.RemoveMaterialProperty2(swInConfigurationOpts_e.swThisConfiguration, varConfNames)
                                         IswModel.GraphicsRedraw2()
                                         Continue For

@@ -88,10 +88,6 @@ Partial Public Class FormNest01
             ' Configuration manager
             swActiveConfiguration = IswModel.GetActiveConfiguration()
 
-            ' Child component of active configuration
-            swConfRoot = swActiveConfiguration.GetRootComponent3(True)
-            swConfChildComps = swConfRoot.GetChildren()
-
             strActiveConfigName = swActiveConfiguration.Name
             ' CommandInProgress is reset on the normal path and in the Catch block, so an
             ' exception cannot leave it set.
@@ -118,6 +114,9 @@ Partial Public Class FormNest01
             ' Document type 2 is an assembly.
             If IswModel.GetType = "2" Then
                 swActiveConfiguration = IswModel.GetActiveConfiguration()
+                ' Child component of active configuration
+                swConfRoot = swActiveConfiguration.GetRootComponent3(True)
+                swConfChildComps = swConfRoot.GetChildren()
                 AnzeigeStatusNamenArray = swActiveConfiguration.GetDisplayStates   'Namensliste beschaffen
 
                 intStatus1 = swActiveConfiguration.GetDisplayStatesCount()

@@ -548,6 +548,7 @@ Namespace SolidWorks.Interop.sldworks
             Dim found As SwItem = Doc.FindView(Name)
             If found Is Nothing Then found = Doc.Sheets.Find(Function(s) s.Name = Name)
             If found Is Nothing Then found = Doc.FindFeature(Name)
+            If found Is Nothing Then found = Doc.FindComponent(Name)
             If found Is Nothing Then Return False
             Return found.SelectInDoc(Append)
         End Function

@@ -1,0 +1,242 @@
+''' <summary>J37 Bohrungsassistent Farbe, J38 Bohrungsassistent Farbe Löschen, J41 Anzeigestatus sortieren, J42 Anzeigestatus Normteile.</summary>
+Public Class HoleAndDisplayStateTests
+
+    Private Shared PresetDb As String
+
+    ''' <summary>The preset chains (h.BuildPresets), built once and copied into later tests' databases.</summary>
+    Private Shared Sub Presets(h As Harness)
+        Dim db = IO.Path.Combine(h.Folder, "NestSwData.db")
+        If PresetDb Is Nothing Then
+            h.BuildPresets()
+            PresetDb = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Presets10.db")
+            IO.File.Copy(db, PresetDb, True)
+        Else
+            IO.File.Copy(PresetDb, db, True)
+        End If
+        h.Dialogs.Clear()
+    End Sub
+
+    Private Shared Function Model(h As Harness, DocType As Integer, Name As String) As DrawingDoc
+        Dim app As New SldWorks
+        Dim d As New DrawingDoc With {.DocType = DocType, .PathName = "C:\Proj\" & Name}
+        app.AddDocument(d)
+        h.Connect(app)
+        Return d
+    End Function
+
+    ''' <summary>A hole wizard feature of this hole type, coloured r, g, b (0-255) when given.</summary>
+    Private Shared Function Hole(d As DrawingDoc, Name As String, Type As Integer, ParamArray Rgb As Integer()) As Feature
+        Dim f = d.AddFeature(New Feature With {.Name = Name, .TypeName = "HoleWzd", .Definition = New WizardHoleFeatureData2 With {.Type = Type}})
+        If Rgb.Length = 3 Then f.MaterialValues("Standard") = {Rgb(0) / 255, Rgb(1) / 255, Rgb(2) / 255, 1, 1, 0.5, 0.4, 0, 0}
+        Return f
+    End Function
+
+    Private Shared Function Colour(f As Feature) As String
+        Dim v As Double() = Nothing
+        If Not f.MaterialValues.TryGetValue("Standard", v) Then Return "none"
+        Return String.Join(".", v.Select(Function(x, i) If(i < 3, CStr(Math.Round(x * 255)), CStr(x))))
+    End Function
+
+    <Fact>
+    Public Sub HoleColourColoursEachTypeByItsRgbAndRemovesWhereTheValueSaysSo()
+        Using h As New Harness()
+            Presets(h)
+            Dim d = Model(h, 1, "Platte.SLDPRT")
+            Dim blind = Hole(d, "M6 Bohrung", 22, 10, 20, 30)
+            Dim gewinde = Hole(d, "M8 Gewinde", 31, 10, 20, 30)
+            Dim durch = Hole(d, "Durchgang", 25, 10, 20, 30)
+            Dim ohne = Hole(d, "Ohne Farbe", 23)
+            Dim other = d.AddFeature(New Feature With {.Name = "Extrude1", .TypeName = "Extrusion"})
+            other.MaterialValues("Standard") = {0.2, 0.2, 0.2}
+
+            h.RunChain(h.Chain("Bohrungsassistent Farbe"))
+
+            Assert.Equal("0.175.175.1.1.0,5.0,4.0.0", Colour(blind))
+            Assert.Equal("255.255.0.1.1.0,5.0,4.0.0", Colour(gewinde))
+            Assert.Equal("none", Colour(durch))
+            Assert.Equal("none", Colour(ohne))
+            Assert.Equal("51.51.51", Colour(other))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub HoleColourNotUpdatedLeavesColoursButAnotherChoiceColoursItsType()
+        Using h As New Harness()
+            Presets(h)
+            Dim d = Model(h, 2, "Baugruppe.SLDASM")
+            Dim blind = Hole(d, "M6 Bohrung", 22, 10, 20, 30)
+            Dim gewinde = Hole(d, "M8 Gewinde", 31, 10, 20, 30)
+            Dim chain = h.Chain("Bohrungsassistent Farbe nicht aktualisieren")
+            h.SetOption(chain, "31 - Gewindebohrung Blind", "255.095.000")
+
+            h.RunChain(chain)
+
+            Assert.Equal("10.20.30.1.1.0,5.0,4.0.0", Colour(blind))
+            Assert.Equal("255.95.0.1.1.0,5.0,4.0.0", Colour(gewinde))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub HoleColourDeleteRemovesEveryHoleColourOnly()
+        Using h As New Harness()
+            Presets(h)
+            Dim d = Model(h, 1, "Platte.SLDPRT")
+            Dim holes = {Hole(d, "M6 Bohrung", 22, 10, 20, 30), Hole(d, "Langloch", 72, 1, 2, 3)}
+            Dim other = d.AddFeature(New Feature With {.Name = "Extrude1", .TypeName = "Extrusion"})
+            other.MaterialValues("Standard") = {0.2, 0.2, 0.2}
+
+            h.RunChain(h.Chain("Bohrungsassistent Farbe Löschen"))
+
+            Assert.All(holes, Sub(f) Assert.Equal("none", Colour(f)))
+            Assert.Equal("51.51.51", Colour(other))
+        End Using
+    End Sub
+
+    ' ---------------------------------------------------------------- display states
+
+    ''' <summary>An assembly whose active configuration has these display states, the first one active, and a root component.</summary>
+    Private Shared Function Assembly(h As Harness, ParamArray States As String()) As DrawingDoc
+        Dim d = Model(h, 2, "Baugruppe.SLDASM")
+        Dim c = d.ActiveConfigurationItem
+        c.DisplayStates = States.ToList
+        c.ActiveDisplayState = States(0)
+        c.RootComponent = New Component2 With {.Doc = d, .Name = "Baugruppe"}
+        Return d
+    End Function
+
+    <Fact>
+    Public Sub DisplayStateSortRecreatesTheStatesInSortedOrderWithTheirLook()
+        Using h As New Harness()
+            Presets(h)
+            Dim d = Assembly(h, "Zeta", "Alpha", "Mitte")
+            Dim part = d.ActiveConfigurationItem.RootComponent.AddChild(New Component2 With {.Name = "Teil-1"})
+            part.SetVisible("Alpha", False)
+
+            h.RunChain(h.Chain("Anzeigestatus sortieren"))
+
+            Dim c = d.ActiveConfigurationItem
+            Assert.Equal({"Alpha", "Mitte", "Zeta"}, c.DisplayStates)
+            Assert.Equal("Alpha", c.ActiveDisplayState)
+            Assert.False(part.IsVisibleIn("Alpha"))
+            Assert.True(part.IsVisibleIn("Zeta"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DisplayStateSortGivesChosenNamesWithPrefixIndexAndSuffix()
+        Using h As New Harness()
+            Presets(h)
+            Dim d = Model(h, 1, "Platte.SLDPRT")
+            d.ActiveConfigurationItem.DisplayStates = New List(Of String) From {"Zeta", "Alpha"}
+            d.ActiveConfigurationItem.ActiveDisplayState = "Zeta"
+            Dim chain = h.Chain("Anzeigestatus sortieren")
+            h.SetOption(chain, "Neuer Name", "Prefix Index Alter Name Sufix")
+            h.SetOption(chain, "Prefix", "Konf")
+            h.SetOption(chain, "Suffix", "Kein")
+            h.SetOption(chain, "Anfang Index", "1")
+            h.SetOption(chain, "Separator", "_")
+            h.SetOption(chain, "Anzeigestatus zu aktivieren", "Neu letztes")
+
+            h.RunChain(chain)
+
+            Assert.Equal({"Standard_1_Alpha_", "Standard_2_Zeta_"}, d.ActiveConfigurationItem.DisplayStates)
+            Assert.Equal("Standard_2_Zeta_", d.ActiveConfigurationItem.ActiveDisplayState)
+        End Using
+    End Sub
+
+    ''' <summary>A top-level component of the assembly: a part (or sub-assembly) with a toolbox type.</summary>
+    Private Shared Function Comp(d As DrawingDoc, Name As String, Optional Toolbox As Integer = 0, Optional Pattern As Boolean = False, Optional DocType As Integer = 1, Optional Fastener As Boolean = False) As Component2
+        Dim m As New DrawingDoc With {.DocType = DocType, .PathName = "C:\Proj\" & Name & ".SLDPRT"}
+        m.Extension.ToolboxPartType = Toolbox
+        If Fastener Then m.DocumentProperties.Add3("IsFastener", 30, "1", 0)
+        Return d.ActiveConfigurationItem.RootComponent.AddChild(New Component2 With {.Name = Name, .ModelDoc = m, .PatternInstance = Pattern})
+    End Function
+
+    Private Shared ReadOnly States As String() = {"normal", "ohne normteile muster", "ohne normteile"}
+
+    ''' <summary>"1" or "0" per display state: shown or hidden in normal, ohne normteile muster, ohne normteile.</summary>
+    Private Shared Function Shown(c As Component2) As String
+        Return String.Join("", States.Select(Function(s) If(c.IsVisibleIn(s), "1", "0")))
+    End Function
+
+    <Fact>
+    Public Sub NormteilePresetsBuildThreeStatesHidingStandardPartsAsEachSays()
+        Using h As New Harness()
+            Presets(h)
+            Dim d = Assembly(h, "Anzeigestatus-1", "Alt")
+            Dim rahmen = Comp(d, "Rahmen-1")
+            rahmen.SetVisible("Anzeigestatus-1", False)
+            Dim schraube = Comp(d, "Schraube-1", Toolbox:=1, Pattern:=True)
+            Dim mutter = Comp(d, "Mutter-1", Toolbox:=2)
+            Dim scheibe = Comp(d, "Scheibe-1", Fastener:=True)
+            Dim unter = Comp(d, "Unter-1", DocType:=2)
+            Dim aus = Comp(d, "Aus-1", Toolbox:=1)
+            aus.IsSuppressedFlag = True
+            Dim c = d.ActiveConfigurationItem
+
+            For Each run In {({"Anzeigestatus - Normal", "normal"}), ({"Anzeigestatus - ohne Normteile Muster", "ohne normteile muster"}), ({"Anzeigestatus - ohne Normteile", "ohne normteile"})}
+                h.Connect(CType(d.App, SldWorks))
+                h.RunChain(h.Chain(run(0)))
+                Assert.Equal(run(1), c.ActiveDisplayState)
+                Assert.Subset(c.DisplayStates.ToHashSet, States.ToHashSet)
+                Assert.DoesNotContain("Alt", c.DisplayStates)
+                Assert.Equal("111", Shown(rahmen))
+                Assert.Equal("100", Shown(schraube))
+                Assert.Equal("110", Shown(mutter))
+                Assert.Equal("110", Shown(scheibe))
+                Assert.Equal("111", Shown(unter))
+                Assert.Equal("111", Shown(aus))
+                Assert.Equal("ohne normteile", unter.ReferencedDisplayState2)
+            Next
+            Assert.Empty(h.Dialogs)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NormteileNothingToDoAndOtherChoicesKeepStatesAndFasteners()
+        Using h As New Harness()
+            Presets(h)
+            Dim d = Assembly(h, "Anzeigestatus-1", "Alt")
+            Dim schraube = Comp(d, "Schraube-1", Toolbox:=1)
+            Dim scheibe = Comp(d, "Scheibe-1", Fastener:=True)
+            Dim chain = h.Chain("Anzeigestatus - Normal")
+            For Each s In {"Anzeigestatus 1", "Anzeigestatus 2", "Anzeigestatus 3"}
+                h.SetOption(chain, s, "0~0")
+            Next
+
+            h.RunChain(chain)
+
+            Assert.Contains("Nichts zu machen", Assert.Single(h.Dialogs))
+            Assert.Equal({"Anzeigestatus-1", "Alt"}, d.ActiveConfigurationItem.DisplayStates)
+
+            h.SetOption(chain, "Anzeigestatus 1", "normal")
+            h.SetOption(chain, "Anzeigestatus 3", "ohne normteile")
+            h.SetOption(chain, "Andere Anzeigestatus löschen", "False")
+            h.SetOption(chain, "IsFastener", "False")
+            h.Connect(CType(d.App, SldWorks))
+            h.RunChain(chain)
+
+            Assert.Equal({"Anzeigestatus-1", "Alt", "normal", "ohne normteile"}, d.ActiveConfigurationItem.DisplayStates)
+            Assert.Equal("normal", d.ActiveConfigurationItem.ActiveDisplayState)
+            Assert.False(schraube.IsVisibleIn("ohne normteile"))
+            Assert.True(scheibe.IsVisibleIn("ohne normteile"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NormteileOnAPartRecreatesOnlyThePartState()
+        Using h As New Harness()
+            Presets(h)
+            Dim d = Model(h, 1, "Platte.SLDPRT")
+            d.ActiveConfigurationItem.DisplayStates.Add("Alt")
+
+            h.RunChain(h.Chain("Anzeigestatus Teil = AnzSt"))
+
+            Assert.Empty(h.Dialogs)
+            Assert.Contains("AnzSt", d.ActiveConfigurationItem.DisplayStates)
+            Assert.DoesNotContain("Alt", d.ActiveConfigurationItem.DisplayStates)
+            Assert.Equal("AnzSt", d.ActiveConfigurationItem.ActiveDisplayState)
+        End Using
+    End Sub
+
+End Class
