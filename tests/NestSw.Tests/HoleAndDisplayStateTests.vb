@@ -25,70 +25,69 @@ Public Class HoleAndDisplayStateTests
     End Function
 
     ''' <summary>A hole wizard feature of this hole type, coloured r, g, b (0-255) when given.</summary>
-    Private Shared Function Hole(d As DrawingDoc, Name As String, Type As Integer, ParamArray Rgb As Integer()) As Feature
+    Private Shared Sub Hole(d As DrawingDoc, Name As String, Type As Integer, ParamArray Rgb As Integer())
         Dim f = d.AddFeature(New Feature With {.Name = Name, .TypeName = "HoleWzd", .Definition = New WizardHoleFeatureData2 With {.Type = Type}})
         If Rgb.Length = 3 Then f.MaterialValues("Standard") = {Rgb(0) / 255, Rgb(1) / 255, Rgb(2) / 255, 1, 1, 0.5, 0.4, 0, 0}
-        Return f
+    End Sub
+
+    ''' <summary>The presets and a model with holes "M6 Bohrung" (type 22) and "M8 Gewinde" (type 31) in 10.20.30, and "Extrude1" in 51.51.51.</summary>
+    Private Shared Function HoleModel(h As Harness, DocType As Integer) As DrawingDoc
+        Presets(h)
+        Dim d = Model(h, DocType, "Platte.SLDPRT")
+        Hole(d, "M6 Bohrung", 22, 10, 20, 30)
+        Hole(d, "M8 Gewinde", 31, 10, 20, 30)
+        d.AddFeature(New Feature With {.Name = "Extrude1", .TypeName = "Extrusion"}).MaterialValues("Standard") = {0.2, 0.2, 0.2}
+        Return d
     End Function
 
-    Private Shared Function Colour(f As Feature) As String
+    ''' <summary>The colour of a feature as r.g.b (0-255) and the other values, or "none".</summary>
+    Private Shared Function Colour(d As DrawingDoc, Name As String) As String
         Dim v As Double() = Nothing
-        If Not f.MaterialValues.TryGetValue("Standard", v) Then Return "none"
+        If Not d.FindFeature(Name).MaterialValues.TryGetValue("Standard", v) Then Return "none"
         Return String.Join(".", v.Select(Function(x, i) If(i < 3, CStr(Math.Round(x * 255)), CStr(x))))
     End Function
 
     <Fact>
     Public Sub HoleColourColoursEachTypeByItsRgbAndRemovesWhereTheValueSaysSo()
         Using h As New Harness()
-            Presets(h)
-            Dim d = Model(h, 1, "Platte.SLDPRT")
-            Dim blind = Hole(d, "M6 Bohrung", 22, 10, 20, 30)
-            Dim gewinde = Hole(d, "M8 Gewinde", 31, 10, 20, 30)
-            Dim durch = Hole(d, "Durchgang", 25, 10, 20, 30)
-            Dim ohne = Hole(d, "Ohne Farbe", 23)
-            Dim other = d.AddFeature(New Feature With {.Name = "Extrude1", .TypeName = "Extrusion"})
-            other.MaterialValues("Standard") = {0.2, 0.2, 0.2}
+            Dim d = HoleModel(h, 1)
+            Hole(d, "Durchgang", 25, 10, 20, 30)
+            Hole(d, "Ohne Farbe", 23)
 
             h.RunChain(h.Chain("Bohrungsassistent Farbe"))
 
-            Assert.Equal("0.175.175.1.1.0,5.0,4.0.0", Colour(blind))
-            Assert.Equal("255.255.0.1.1.0,5.0,4.0.0", Colour(gewinde))
-            Assert.Equal("none", Colour(durch))
-            Assert.Equal("none", Colour(ohne))
-            Assert.Equal("51.51.51", Colour(other))
+            Assert.Equal("0.175.175.1.1.0,5.0,4.0.0", Colour(d, "M6 Bohrung"))
+            Assert.Equal("255.255.0.1.1.0,5.0,4.0.0", Colour(d, "M8 Gewinde"))
+            Assert.Equal("none", Colour(d, "Durchgang"))
+            Assert.Equal("none", Colour(d, "Ohne Farbe"))
+            Assert.Equal("51.51.51", Colour(d, "Extrude1"))
         End Using
     End Sub
 
     <Fact>
     Public Sub HoleColourNotUpdatedLeavesColoursButAnotherChoiceColoursItsType()
         Using h As New Harness()
-            Presets(h)
-            Dim d = Model(h, 2, "Baugruppe.SLDASM")
-            Dim blind = Hole(d, "M6 Bohrung", 22, 10, 20, 30)
-            Dim gewinde = Hole(d, "M8 Gewinde", 31, 10, 20, 30)
+            Dim d = HoleModel(h, 2)
             Dim chain = h.Chain("Bohrungsassistent Farbe nicht aktualisieren")
             h.SetOption(chain, "31 - Gewindebohrung Blind", "255.095.000")
 
             h.RunChain(chain)
 
-            Assert.Equal("10.20.30.1.1.0,5.0,4.0.0", Colour(blind))
-            Assert.Equal("255.95.0.1.1.0,5.0,4.0.0", Colour(gewinde))
+            Assert.Equal("10.20.30.1.1.0,5.0,4.0.0", Colour(d, "M6 Bohrung"))
+            Assert.Equal("255.95.0.1.1.0,5.0,4.0.0", Colour(d, "M8 Gewinde"))
         End Using
     End Sub
 
     <Fact>
     Public Sub HoleColourDeleteRemovesEveryHoleColourOnly()
         Using h As New Harness()
-            Presets(h)
-            Dim d = Model(h, 1, "Platte.SLDPRT")
-            Dim holes = {Hole(d, "M6 Bohrung", 22, 10, 20, 30), Hole(d, "Langloch", 72, 1, 2, 3)}
-            Dim other = d.AddFeature(New Feature With {.Name = "Extrude1", .TypeName = "Extrusion"})
-            other.MaterialValues("Standard") = {0.2, 0.2, 0.2}
+            Dim d = HoleModel(h, 1)
+            Hole(d, "Langloch", 72, 1, 2, 3)
 
             h.RunChain(h.Chain("Bohrungsassistent Farbe Löschen"))
 
-            Assert.All(holes, Sub(f) Assert.Equal("none", Colour(f)))
-            Assert.Equal("51.51.51", Colour(other))
+            Assert.All({"M6 Bohrung", "M8 Gewinde", "Langloch"}, Sub(n) Assert.Equal("none", Colour(d, n)))
+            Assert.Equal("51.51.51", Colour(d, "Extrude1"))
         End Using
     End Sub
 
