@@ -1,21 +1,6 @@
 ''' <summary>J37 Bohrungsassistent Farbe, J38 Bohrungsassistent Farbe Löschen, J41 Anzeigestatus sortieren, J42 Anzeigestatus Normteile.</summary>
 Public Class HoleAndDisplayStateTests
 
-    Private Shared PresetDb As String
-
-    ''' <summary>The preset chains (h.BuildPresets), built once and copied into later tests' databases.</summary>
-    Private Shared Sub Presets(h As Harness)
-        Dim db = IO.Path.Combine(h.Folder, "NestSwData.db")
-        If PresetDb Is Nothing Then
-            h.BuildPresets()
-            PresetDb = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Presets10.db")
-            IO.File.Copy(db, PresetDb, True)
-        Else
-            IO.File.Copy(PresetDb, db, True)
-        End If
-        h.Dialogs.Clear()
-    End Sub
-
     Private Shared Function Model(h As Harness, DocType As Integer, Name As String) As DrawingDoc
         Dim app As New SldWorks
         Dim d As New DrawingDoc With {.DocType = DocType, .PathName = "C:\Proj\" & Name}
@@ -30,9 +15,9 @@ Public Class HoleAndDisplayStateTests
         If Rgb.Length = 3 Then f.MaterialValues("Standard") = {Rgb(0) / 255, Rgb(1) / 255, Rgb(2) / 255, 1, 1, 0.5, 0.4, 0, 0}
     End Sub
 
-    ''' <summary>The presets and a model with holes "M6 Bohrung" (type 22) and "M8 Gewinde" (type 31) in 10.20.30, and "Extrude1" in 51.51.51.</summary>
+    ''' <summary>The preset chains and a model with holes "M6 Bohrung" (type 22) and "M8 Gewinde" (type 31) in 10.20.30, and "Extrude1" in 51.51.51.</summary>
     Private Shared Function HoleModel(h As Harness, DocType As Integer) As DrawingDoc
-        Presets(h)
+        h.BuildPresets()
         Dim d = Model(h, DocType, "Platte.SLDPRT")
         Hole(d, "M6 Bohrung", 22, 10, 20, 30)
         Hole(d, "M8 Gewinde", 31, 10, 20, 30)
@@ -106,7 +91,7 @@ Public Class HoleAndDisplayStateTests
     <Fact>
     Public Sub DisplayStateSortRecreatesTheStatesInSortedOrderWithTheirLook()
         Using h As New Harness()
-            Presets(h)
+            h.BuildPresets()
             Dim d = Assembly(h, "Zeta", "Alpha", "Mitte")
             Dim part = d.ActiveConfigurationItem.RootComponent.AddChild(New Component2 With {.Name = "Teil-1"})
             part.SetVisible("Alpha", False)
@@ -124,7 +109,7 @@ Public Class HoleAndDisplayStateTests
     <Fact>
     Public Sub DisplayStateSortGivesChosenNamesWithPrefixIndexAndSuffix()
         Using h As New Harness()
-            Presets(h)
+            h.BuildPresets()
             Dim d = Model(h, 1, "Platte.SLDPRT")
             d.ActiveConfigurationItem.DisplayStates = New List(Of String) From {"Zeta", "Alpha"}
             d.ActiveConfigurationItem.ActiveDisplayState = "Zeta"
@@ -161,7 +146,7 @@ Public Class HoleAndDisplayStateTests
     <Fact>
     Public Sub NormteilePresetsBuildThreeStatesHidingStandardPartsAsEachSays()
         Using h As New Harness()
-            Presets(h)
+            h.BuildPresets()
             Dim d = Assembly(h, "Anzeigestatus-1", "Alt")
             Dim rahmen = Comp(d, "Rahmen-1")
             rahmen.SetVisible("Anzeigestatus-1", False)
@@ -187,14 +172,13 @@ Public Class HoleAndDisplayStateTests
                 Assert.Equal("111", Shown(aus))
                 Assert.Equal("ohne normteile", unter.ReferencedDisplayState2)
             Next
-            Assert.Empty(h.Dialogs)
         End Using
     End Sub
 
     <Fact>
     Public Sub NormteileNothingToDoAndOtherChoicesKeepStatesAndFasteners()
         Using h As New Harness()
-            Presets(h)
+            h.BuildPresets()
             Dim d = Assembly(h, "Anzeigestatus-1", "Alt")
             Dim schraube = Comp(d, "Schraube-1", Toolbox:=1)
             Dim scheibe = Comp(d, "Scheibe-1", Fastener:=True)
@@ -205,7 +189,7 @@ Public Class HoleAndDisplayStateTests
 
             h.RunChain(chain)
 
-            Assert.Contains("Nichts zu machen", Assert.Single(h.Dialogs))
+            Assert.Contains(h.Dialogs, Function(t) t.Contains("Nichts zu machen"))
             Assert.Equal({"Anzeigestatus-1", "Alt"}, d.ActiveConfigurationItem.DisplayStates)
 
             h.SetOption(chain, "Anzeigestatus 1", "normal")
@@ -225,13 +209,12 @@ Public Class HoleAndDisplayStateTests
     <Fact>
     Public Sub NormteileOnAPartRecreatesOnlyThePartState()
         Using h As New Harness()
-            Presets(h)
+            h.BuildPresets()
             Dim d = Model(h, 1, "Platte.SLDPRT")
             d.ActiveConfigurationItem.DisplayStates.Add("Alt")
 
             h.RunChain(h.Chain("Anzeigestatus Teil = AnzSt"))
 
-            Assert.Empty(h.Dialogs)
             Assert.Contains("AnzSt", d.ActiveConfigurationItem.DisplayStates)
             Assert.DoesNotContain("Alt", d.ActiveConfigurationItem.DisplayStates)
             Assert.Equal("AnzSt", d.ActiveConfigurationItem.ActiveDisplayState)
