@@ -448,7 +448,7 @@ Partial Public Class FormNest01
 
             Next
             lstNestSw.Items.Add(" ")
-            For i = 0 To strZeilen.GetUpperBound(0)
+            For i = 0 To numViews
                 lstNestSw.Items.Add(strZeilen(i))
             Next
             lstNestSw.Items.Add(" ")

@@ -28,7 +28,7 @@ Partial Public Class FormNest01
             Dim strBlattVorlage As String = ""
             Dim strBlattmassAnpassen As String = ""
             Dim strAnsichtmassAnpassen As String = ""
-            Dim strBereich As String = ""
+            Dim strBereich As String = strBereichPub
 
             Dim j As Integer
             For j = 0 To ArrEnumName.GetUpperBound(0)
@@ -70,7 +70,7 @@ Partial Public Class FormNest01
             ' chain can match it again. Any other value, including 100, leaves width and height at
             ' 0.
             If intBlattGrosse = 0 Then
-                dblWidth = 0.1189
+                dblWidth = 1.189
                 dblHeight = 0.841
                 intBlattGrosse = 11
                 intVorlageGrosse = 11
@@ -171,9 +171,9 @@ Partial Public Class FormNest01
             Dim bolReloadTemplate As Boolean = True
             ' "False" keeps the old denominator whatever step was computed.
             If strBlattmassAnpassen = "False" Then scale2new = scale2alt
+            If strBlattVorlage = "0~0" Then bolReloadTemplate = False
             If strBlattVorlage = "0~0" Then strBlattVorlage = StrTemplateNameAlt
             If strBlatName = "0~0" Then strBlatName = StrBlattNameAlt
-            If strBlatName = "0~0" Then bolReloadTemplate = False
 
             i = 0
 

@@ -38,10 +38,16 @@ Namespace SolidWorks.Interop.sldworks
 
         Public Function SetSize(Size As Integer, W As Double, H As Double) As Boolean
             PaperSize = Size
-            Width = W
-            Height = H
+            Resize(W, H)
             Return True
         End Function
+
+        ''' <summary>Width and height of 0 keep the sheet's size (the program passes 0 where it keeps the paper size).</summary>
+        Public Sub Resize(W As Double, H As Double)
+            If W <= 0 OrElse H <= 0 Then Return
+            Width = W
+            Height = H
+        End Sub
 
         ''' <summary>Paper size, template size, scale 1 and 2, first angle, width, height, same custom property view.</summary>
         Public Function GetProperties2() As Object
@@ -54,8 +60,7 @@ Namespace SolidWorks.Interop.sldworks
             Scale1 = S1
             Scale2 = S2
             FirstAngle = First
-            Width = W
-            Height = H
+            Resize(W, H)
             Return True
         End Function
 
@@ -107,7 +112,7 @@ Namespace SolidWorks.Interop.sldworks
         Inherits SwItem
         Public Sheet As Sheet
         Public Visible As Boolean = True
-        Public Position As Object = New Double() {0, 0}
+        Public PositionValue As Double() = {0, 0}
         Public Outline As Double() = {0, 0, 0.1, 0.1}
         Public ScaleRatioValue As Double() = {1, 1}
         Public UseSheetScale As Integer = 1
@@ -145,9 +150,20 @@ Namespace SolidWorks.Interop.sldworks
             Return Visible
         End Function
 
+        ''' <summary>Read and set as a copy of the view's centre.</summary>
+        Public Property Position As Object
+            Get
+                Return PositionValue.Clone
+            End Get
+            Set(value As Object)
+                PositionValue = CType(CType(value, Double()).Clone, Double())
+            End Set
+        End Property
+
+        ''' <summary>Read as a copy; setting it gives the view its own scale.</summary>
         Public Property ScaleRatio As Object
             Get
-                Return ScaleRatioValue
+                Return ScaleRatioValue.Clone
             End Get
             Set(value As Object)
                 ScaleRatioValue = New Double() {CDbl(value(0)), CDbl(value(1))}

@@ -434,8 +434,7 @@ Namespace SolidWorks.Interop.sldworks
             s.Scale2 = Scale2
             s.FirstAngle = FirstAngle
             s.TemplateName = TemplateName
-            s.Width = Width
-            s.Height = Height
+            s.Resize(Width, Height)
             s.PropertyView = PropertyViewName
             Return True
         End Function
