@@ -166,7 +166,7 @@ Namespace SolidWorks.Interop.sldworks
         End Property
 
         Public Function GetOutline() As Object
-            Return Outline
+            Return If(ModelOutline(), Outline)
         End Function
 
         Public Function GetReferencedModelName() As String

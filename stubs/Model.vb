@@ -306,7 +306,7 @@ Namespace SolidWorks.Interop.sldworks
             Dim f As New Feature With {.Name = If(TypeOf Data Is BoundingBoxFeatureData, "Bounding Box", "Feature" & Doc.Features.Count + 1), .Definition = Data}
             If TypeOf Data Is BoundingBoxFeatureData Then
                 f.TypeName = "BoundingBoxProfileFeat"
-                f.Box = Doc.ModelBox
+                f.Box = Doc.BoxIn(Doc.ActiveConfigurationItem.Name)
             End If
             Return Doc.AddFeature(f)
         End Function

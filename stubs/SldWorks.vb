@@ -445,6 +445,8 @@ Namespace SolidWorks.Interop.sldworks
 
         Public Function GenerateViewPaletteViews(FileName As String) As Boolean
             PaletteSource = FileName
+            Dim m = If(App Is Nothing, Nothing, App.FindDocument(FileName))
+            If m IsNot Nothing Then PaletteViewNames = m.ModelViews
             Return PaletteViewNames IsNot Nothing
         End Function
 
@@ -464,6 +466,7 @@ Namespace SolidWorks.Interop.sldworks
             If PaletteViewNames Is Nothing OrElse Array.IndexOf(PaletteViewNames, Name) < 0 Then Return Nothing
             Dim v = AddView(Name, X, Y)
             v.OrientationName = Name
+            IView.StandardAxes.TryGetValue(Name, v.Axes)
             v.ReferencedDocumentItem = If(App Is Nothing, Nothing, App.FindDocument(PaletteSource))
             Return v
         End Function
@@ -475,6 +478,8 @@ Namespace SolidWorks.Interop.sldworks
             v.ReferencedDocumentItem = parent.ReferencedDocumentItem
             v.ReferencedConfiguration = parent.ReferencedConfiguration
             v.ParentView = parent
+            v.ProjectFrom(parent)
+            ClearSelection2(True)
             Return v
         End Function
 
@@ -483,6 +488,7 @@ Namespace SolidWorks.Interop.sldworks
             v.ReferencedDocumentItem = If(App Is Nothing, Nothing, App.FindDocument(ModelName))
             v.ReferencedConfiguration = Configuration
             v.FlatPattern = True
+            v.ShowFlatPattern()
             Return v
         End Function
 
@@ -545,6 +551,7 @@ Namespace SolidWorks.Interop.sldworks
 
         ''' <summary>Selects a view, sheet, feature or annotation of the document by its name.</summary>
         Public Function SelectByID2(Name As String, Type As String, X As Double, Y As Double, Z As Double, Append As Boolean, Mark As Integer, Callout As Object, Options As Integer) As Boolean
+            If Type = "EXTSKETCHSEGMENT" Then Return Doc.SelectSketchSegment(Name, Append)
             Dim found As SwItem = Doc.FindView(Name)
             If found Is Nothing Then found = Doc.Sheets.Find(Function(s) s.Name = Name)
             If found Is Nothing Then found = Doc.FindFeature(Name)
