@@ -402,7 +402,7 @@ Partial Public Class FormNest01
 
         For intFeChaCount = 0 To intFeChaMax
             If strFeChaName(intFeChaCount).GetTypeName2 = "Fillet" Or strFeChaName(intFeChaCount).GetTypeName = "Fillet" Then
-                bolBuffer = BolFeatChamferFillet(strFeChaName(intFeChaCount), dblSketchNamePlanePunkte, strFlangeName, intFlangeCount, dblBlechDicke, True, Nothing)
+                bolBuffer = BolFeatChamferFillet(strFeChaName(intFeChaCount), dblSketchNamePlanePunkte, strSketchName, intFlangeCount, dblBlechDicke, True, Nothing)
                 If bolBuffer = True Then bolStepExportErfolg = True
                 lstNestSw.Items.Add("Fillet/Chamfer:: " & strFeChaName(intFeChaCount).Name & "  bolReturn: " & bolBuffer)
                 lstNestSw.Items.Add("---")
@@ -412,7 +412,7 @@ Partial Public Class FormNest01
 
         For intFeChaCount = 0 To intFeChaMax
             If strFeChaName(intFeChaCount).GetTypeName2 = "Chamfer" Or strFeChaName(intFeChaCount).GetTypeName = "Chamfer" Then
-                bolBuffer = BolFeatChamferFillet(strFeChaName(intFeChaCount), dblSketchNamePlanePunkte, strFlangeName, intFlangeCount, dblBlechDicke, True, Nothing)
+                bolBuffer = BolFeatChamferFillet(strFeChaName(intFeChaCount), dblSketchNamePlanePunkte, strSketchName, intFlangeCount, dblBlechDicke, True, Nothing)
                 If bolBuffer = True Then bolStepExportErfolg = True
                 lstNestSw.Items.Add("Fillet/Chamfer:: " & strFeChaName(intFeChaCount).Name & "  bolReturn: " & bolBuffer)
                 lstNestSw.Items.Add("---")

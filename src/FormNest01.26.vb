@@ -63,9 +63,9 @@ Partial Public Class FormNest01
                     ' face, then every edge of each loop. lngFeaCnt starts at -1, so the first
                     ' entry goes to index 0.
                     ReDim Preserve vChild(lngFeaCnt)
-                    ' Grows bolIsFliped only on the first pass, so its indices stay in step with
-                    ' vChild. Direct edges keep the default False.
-                    If bolNeuFeat = True Then ReDim Preserve bolIsFliped(lngFeaCnt)
+                    ' Grows bolIsFliped with vChild, so its indices stay in step with vChild, also
+                    ' for a fillet's copy, which gets none. Direct edges keep the default False.
+                    ReDim Preserve bolIsFliped(lngFeaCnt)
                     vChild(lngFeaCnt) = vEdges(iEdgi)
                     swEdge = vEdges(iEdgi)
                 Next
@@ -77,7 +77,7 @@ Partial Public Class FormNest01
                     For ii = 0 To varComponenten.GetUpperBound(0)
                         lngFeaCnt = lngFeaCnt + 1
                         ReDim Preserve vChild(lngFeaCnt)
-                        If bolNeuFeat = True Then ReDim Preserve bolIsFliped(lngFeaCnt)
+                        ReDim Preserve bolIsFliped(lngFeaCnt)
                         vChild(lngFeaCnt) = varComponenten(ii)
                         swEdge = varComponenten(ii)
                         If bolNeuFeat = True Then bolIsFliped(lngFeaCnt) = swChFe.GetIsFlipped(swEdge)
@@ -93,7 +93,7 @@ Partial Public Class FormNest01
                     For ii = 0 To varComponenten.GetUpperBound(0)
                         lngFeaCnt = lngFeaCnt + 1
                         ReDim Preserve vChild(lngFeaCnt)
-                        If bolNeuFeat = True Then ReDim Preserve bolIsFliped(lngFeaCnt)
+                        ReDim Preserve bolIsFliped(lngFeaCnt)
                         vChild(lngFeaCnt) = varComponenten(ii)
                         swEdge = varComponenten(ii)
                         If bolNeuFeat = True Then bolIsFliped(lngFeaCnt) = swChFe.GetIsFlipped(swEdge)
@@ -113,6 +113,7 @@ Partial Public Class FormNest01
                 vEdges = swFilFe.Edges
                 lngEdgeCnt = swFilFe.GetEdgeCount
                 lngLoopCount = swFilFe.GetLoopCount
+                vLoops = swFilFe.Loops
                 lngFaceCnt = swFilFe.GetFaceCount(0)
                 vFaces = swFilFe.GetFaces(0)
                 swFilSp = swFilFe
@@ -142,7 +143,7 @@ Partial Public Class FormNest01
         If bolNeuFeat = True Then
             BolFeatChamferFillet = False
             feaChamferFillet.SetSuppression2(swFeatureSuppressionAction_e.swSuppressFeature, swInConfigurationOpts_e.swThisConfiguration, Nothing)
-            If lngEdgeCnt > 0 Then
+            If IsNothing(vEdges) = False Then
                 Dim oEntity As Entity
                 oEntity = vEdges(0)
                 ' The first selection replaces any existing selection, and later ones append.

@@ -84,6 +84,7 @@ Namespace SolidWorks.Interop.sldworks
         End Property
 
         Public Function AddConfiguration(Name As String, Comment As String, AlternateName As String, Options As Integer, ParentConfigName As String, Description As String) As Configuration
+            If Doc.Configurations.Exists(Function(c) c.Name = Name) Then Return Nothing
             Dim parent = Doc.Configurations.Find(Function(c) c.Name = ParentConfigName)
             Dim c2 = Doc.AddConfiguration(Name, parent)
             c2.Description = Description
@@ -219,7 +220,7 @@ Namespace SolidWorks.Interop.sldworks
         End Function
 
         Public Function ModifyDefinition(Data As Object, Model As Object, Component As Object) As Boolean
-            Definition = Data
+            If Data IsNot Nothing Then Definition = Data
             Return Data IsNot Nothing
         End Function
 
@@ -321,11 +322,12 @@ Namespace SolidWorks.Interop.sldworks
             Return True
         End Function
 
-        ''' <summary>Inserts a chamfer on the selected edges, named after the selection's feature.</summary>
+        ''' <summary>Inserts a chamfer on the selected edges, faces and loops.</summary>
         Public Function InsertFeatureChamfer(Options As Integer, ChamferType As Integer, Width As Double, Angle As Double, OtherDist As Double, VertexDist1 As Double, VertexDist2 As Double, VertexDist3 As Double) As Object
             If Doc.SelMgr.Items.Count = 0 Then Return Nothing
             Dim f As New Feature With {.Name = "Chamfer" & Doc.Features.Count + 1, .TypeName = "Chamfer"}
-            f.Definition = New ChamferFeatureData With {.Width = Width, .Angle = Angle, .Edges = Doc.SelMgr.Items.ToArray}
+            Dim s = Doc.SelMgr.Items
+            f.Definition = New ChamferFeatureData With {.Width = Width, .Angle = Angle, .Edges = s.OfType(Of Edge).ToArray, .Faces = s.OfType(Of Face2).ToArray, .Loops = s.OfType(Of [Loop]).ToArray}
             Return Doc.AddFeature(f)
         End Function
     End Class
