@@ -119,4 +119,58 @@ Public Class BlechStepSaveTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub BlechStepSaveWithDocumentFolderSavesBesideThePartAndOpensTheCopy()
+        Using h As New Harness()
+            Dim app As New SldWorks
+            Dim d = Blech(h, app, False)
+            Dim chain = h.NewChain("BlechStepSave", "Dokument")
+            h.SetOption(chain, "Dokument muss schreibgeschützt sein", "False")
+            h.SetOption(chain, "Export Ordner", "Dokument Ordner")
+            h.SetOption(chain, "Export Unterordner", "0~0")
+            h.SetOption(chain, "Neues Teil öffnen", "True")
+            h.Connect(app)
+            h.RunChain(chain)
+            Dim copy = h.Folder & "\Blech_Part.SLDPRT"
+            Assert.Equal(copy, d.PathName)
+            Assert.True(File.Exists(copy))
+            Assert.Same(d, app.ActiveDocument)
+            Assert.Contains(app.Documents, Function(x) x.PathName = h.Folder & "\Blech.SLDPRT")
+            Assert.NotNull(d.FindFeature("Fase1 LKT"))
+            Assert.Empty(h.Dialogs)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BlechStepSaveRefusesWritablePartsAnExistingLktConfigurationAndPartsWithoutSheetMetal()
+        Using h As New Harness()
+            Dim app As New SldWorks
+            Dim chain = h.NewChain("BlechStepSave", "Dokument")
+            Dim d = Blech(h, app, False)
+            Dim run = Sub()
+                          h.Connect(app)
+                          h.RunChain(chain)
+                      End Sub
+            run()
+            Assert.Contains("Option schreibgeschütz = True", h.Dialogs.Single)
+            Assert.Single(d.Configurations)
+
+            d.ReadOnlyFlag = True
+            d.AddConfiguration("StandardLKT", d.Configurations(0))
+            run()
+            Assert.Contains("Gibt es schon Derived Konfiguration mit LKT am Ende?", h.Dialogs(1))
+            Assert.Equal(2, d.Configurations.Count)
+
+            d.Features.RemoveAll(Function(f) f.TypeName = "SMBaseFlange")
+            d.Configurations.RemoveAt(1)
+            run()
+            Assert.Contains("Blechfeature sind nicht zu finden!!", h.Status.Items.Cast(Of String))
+            Assert.Equal(2, h.Dialogs.Count)
+            Assert.Equal(14, Wiz(d, "Bohrung1").Type)
+            Assert.False(d.FindFeature("Fase1").Suppressed)
+            Assert.Equal({h.Folder & "\Blech.SLDPRT"}, app.Saved.Values.Select(Function(x) x.PathName))
+            Assert.Same(d, app.ActiveDocument)
+        End Using
+    End Sub
+
 End Class
