@@ -5,6 +5,9 @@ Public Class BlechStepSaveTests
 
     Private Const T As Double = 0.002
 
+    ''' <summary>Removes an empty folder by its literal name (Mono's own calls would read its backslashes as separators).</summary>
+    Private Declare Function rmdir Lib "libc" (Path As String) As Integer
+
     ''' <summary>A flange feature whose profile sketch lies on a plane turned by Rotation (rows); its normal is the last row.</summary>
     Private Shared Function Flange(d As DrawingDoc, Name As String, Type As String, Rotation As Double()) As Feature
         Dim plane As New RefPlane With {.Name = "Ebene " & Name, .Definition = New RefPlaneFeatureData}
@@ -116,6 +119,8 @@ Public Class BlechStepSaveTests
             Assert.True(File.Exists(copy.Replace("\", "/")))
             Assert.Equal(h.Folder & "\Blech.SLDPRT", app.ActiveDocument.PathName)
             Assert.NotSame(d, app.ActiveDocument)
+            ' The program made the export folder under its literal name beside the mapped one.
+            Assert.Equal(0, rmdir(h.Folder & "/C:\Temp\MakroBox\BlechStepSave\Neutralformate"))
         End Using
     End Sub
 
@@ -146,6 +151,7 @@ Public Class BlechStepSaveTests
         Using h As New Harness()
             Dim app As New SldWorks
             Dim chain = h.NewChain("BlechStepSave", "Dokument")
+            h.SetOption(chain, "Export Ordner", "Dokument Ordner")
             Dim d = Blech(h, app, False)
             Dim run = Sub()
                           h.Connect(app)
