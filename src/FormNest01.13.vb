@@ -371,9 +371,11 @@ Partial Public Class FormNest01
             Dim DualTol As Integer = -1
 
             For i As Integer = 0 To ArrEnumName.GetUpperBound(0)
+                If ArrEnumWert(i) = "0~0" Then Continue For
                 If ArrEnumName(i) = "UseDoc" Then UseDoc = ArrEnumWert(i)
-                ' Assigning the string value to an Integer converts it implicitly. Non-numeric
-                ' text throws, and the Catch block handles it.
+                ' Assigning the string value to an Integer converts it implicitly. "0~0" (nicht
+                ' aktualisieren) is skipped above and keeps -1. Other non-numeric text throws,
+                ' and the Catch block handles it.
                 If ArrEnumName(i) = "Primary" Then Primary = ArrEnumWert(i)
                 If ArrEnumName(i) = "Dual" Then Dual = ArrEnumWert(i)
                 If ArrEnumName(i) = "PrimaryTol" Then PrimaryTol = ArrEnumWert(i)

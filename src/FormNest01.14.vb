@@ -103,7 +103,7 @@ Partial Public Class FormNest01
                     Dim swVorlage As ISheet = swview.Sheet
                     Dim oObjects As Object = swVorlage.GetProperties2
                     Dim Blattstyp As Integer = oObjects(0)
-                    Dim A As Double
+                    Dim A As Double = 0
                     ' The first sheet property selects which adjustment applies. Codes 11 down to
                     ' 7 map to A0 through A4, as named by the keys.
                     If Blattstyp = 11 Then A = DoubA0
@@ -381,6 +381,7 @@ Partial Public Class FormNest01
 
             End Select
 
+            IswDrawing.ActivateSheet(strBlattAkt)
             IswModel.ClearSelection2(True)
             IswModel.EditRebuild3()
 

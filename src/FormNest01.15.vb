@@ -257,6 +257,7 @@ Partial Public Class FormNest01
                     Next ii
             End Select
             '=================================================================================================================================================
+            IswDrawing.ActivateSheet(strBlattAkt)
             IswModel.GraphicsRedraw2()
             ' The selection is cleared after the changes, then the rebuild brings the edited
             ' tolerances into the drawing.

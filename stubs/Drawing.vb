@@ -363,7 +363,7 @@ Namespace SolidWorks.Interop.sldworks
     Public Class ICenterLine
         Inherits Annotation
         Public Sub New()
-            AnnotationType = 14
+            AnnotationType = 15
         End Sub
     End Class
 
@@ -477,7 +477,7 @@ Namespace SolidWorks.Interop.sldworks
         Public BomType As Integer
         Public BomFeatureItem As BomFeature
         Public Sub New()
-            AnnotationType = 16
+            AnnotationType = 14
             SelType = swconst.swSelectType_e.swSelANNOTATIONTABLES
         End Sub
 
