@@ -125,7 +125,7 @@ Public Class DimensionTests
     Public Sub BemassungPfeilseiteSetsSideByValueViewScaleAndPaperSize()
         Using h As New Harness()
             Dim d = NewDrawing()
-            ' Threshold on A0 with 5 adjustment: 0.00001 * 1400 * 1.005 = 0.01407.
+            ' Threshold on A0 (Anpassung A0 = 5): 0.00001 * 1400 * 1.005 = 0.01407.
             d.DoublePreferences(26) = 0.00001
             Dim other = d.FindView("V1").AddDimension(0.001)
             other.Type2 = 3
@@ -149,8 +149,7 @@ Public Class DimensionTests
             d.DoublePreferences(26) = 0.5
             d.ActivateSheet("Blatt2")
             Dim big = d.AddView("V4", 0, 0).AddDimension(1000)
-            h.BuildPresets()
-            Run(h, d, h.Chain("Bemassung Pfeilseite"))
+            Run(h, d, h.NewChain("Bemassung Pfeilseite", "Blatt"))
             Assert.Equal(1, Dims(d)("D4").ArrowSide)
             Assert.Equal(0, big.ArrowSide)
         End Using
