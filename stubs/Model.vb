@@ -1,8 +1,8 @@
 ' Stand-in for the CAD program's API (the host stand-in): configurations, custom properties,
-Imports System.Linq
 ' features, components, geometry, sketches and math of a part or assembly, held as plain
 ' in-memory state.
 Imports System.Collections.Generic
+Imports System.Linq
 
 Namespace SolidWorks.Interop.sldworks
 
@@ -264,11 +264,7 @@ Namespace SolidWorks.Interop.sldworks
         End Function
 
         Public Function SetMaterialPropertyValues2(Values As Object, Options As Integer, Configs As Object) As Boolean
-            Dim l As New List(Of Double)
-            For Each x In CType(Values, IEnumerable)
-                l.Add(CDbl(x))
-            Next
-            MaterialValues(ColourKey(Options, Configs)) = l.ToArray
+            MaterialValues(ColourKey(Options, Configs)) = MathUtility.ToDoubles(Values)
             Return True
         End Function
 
