@@ -339,10 +339,6 @@ Namespace SolidWorks.Interop.sldworks
             Next
             Return Nothing
         End Function
-
-        Public Function GetSpecificAnnotation() As Object
-            Return Me
-        End Function
     End Class
 
     Public Class Annotation

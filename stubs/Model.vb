@@ -386,7 +386,6 @@ Namespace SolidWorks.Interop.sldworks
     ''' <summary>The definition of a fillet or chamfer: its edges, faces and loops.</summary>
     Public Class EdgeFeatureData
         Inherits FeatureData
-        Public DefaultRadius As Double
         Public Width As Double
         Public Angle As Double
         Public EdgeList As New List(Of Object)
@@ -637,7 +636,6 @@ Namespace SolidWorks.Interop.sldworks
     Public Class IFace2
         Inherits Entity
         Public Edges As New List(Of Edge)
-        Public Loops As New List(Of [Loop])
         Public Feature As Feature
         Public Area As Double
         Public Sub New()
@@ -654,10 +652,6 @@ Namespace SolidWorks.Interop.sldworks
 
         Public Function GetArea() As Double
             Return Area
-        End Function
-
-        Public Function GetLoops() As Object
-            Return Loops.ConvertAll(Function(e) CObj(e)).ToArray
         End Function
     End Class
 

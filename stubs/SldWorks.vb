@@ -309,10 +309,6 @@ Namespace SolidWorks.Interop.sldworks
             Return True
         End Function
 
-        Public Function GetUserPreferenceToggle(Id As Integer) As Boolean
-            Return Toggles.ContainsKey(Id) AndAlso Toggles(Id)
-        End Function
-
         ' saving
 
         ''' <summary>Writes a small file at Path and remembers this document there.</summary>
