@@ -215,6 +215,8 @@ Partial Public Class FormNest01
             Dim stCommand(3) As String
             Dim stOneDArr() As String
             For n As Integer = 0 To arrId.GetUpperBound(0)
+                ' A chain without commands gives one element holding Nothing: nothing to copy.
+                If IsNothing(arrId(n)) Then Exit For
                 ReDim Preserve stOneDArr(n)
                 stCommand(0) = MakroKetteNamePub
 

@@ -598,11 +598,11 @@ Partial Public Class FormNest01
 
             conn.Open()
             cmd = conn.CreateCommand()
-            ' LIKE with Name followed by % is a prefix match. It also picks up entries of other
-            ' chains whose names begin with this one, and a % or _ inside the name acts as a
-            ' wildcard. By default, SQLite LIKE ignores case for ASCII letters.
+            ' LIKE with Name, ÷ and % matches the entries of this chain only, whose MaccComm keys
+            ' are "<chain name>÷<command>÷<id>". A % or _ inside the name acts as a wildcard. By
+            ' default, SQLite LIKE ignores case for ASCII letters.
             cmd.CommandText = "SELECT * FROM tblMakroKetteCommandEnum WHERE MaccComm LIKE @MaccComm ORDER By ID;"
-            cmd.Parameters.AddWithValue("@MaccComm", Name & "%")
+            cmd.Parameters.AddWithValue("@MaccComm", Name & "÷%")
 
 
             Dim ArrA() As String

@@ -259,7 +259,8 @@ Namespace SolidWorks.Interop.sldworks
 
         Public Function GetMaterialPropertyValues2(Options As Integer, Configs As Object) As Object
             Dim v As Double() = Nothing
-            MaterialValues.TryGetValue(ColourKey(Options, Configs), v)
+            ' A feature with no material values of its own gives nine values of -1.
+            If Not MaterialValues.TryGetValue(ColourKey(Options, Configs), v) Then v = New Double() {-1, -1, -1, -1, -1, -1, -1, -1, -1}
             Return v
         End Function
 

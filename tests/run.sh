@@ -8,6 +8,8 @@ out=tests/NestSw.Tests/bin/Debug/net48
 # The tests' settings are kept apart from the user's.
 XDG_DATA_HOME=$(mktemp -d)
 export XDG_DATA_HOME XDG_CONFIG_HOME="$XDG_DATA_HOME" MONO_IOMAP=all LANG=de_DE.UTF-8
+# The fonts as the README's start command has them.
+export FONTCONFIG_FILE="$PWD/src/fonts.conf"
 set +e
 xvfb-run -a -s "-screen 0 1920x1080x24" mono "$out/xunit.console.exe" "$out/NestSw.Tests.dll" -parallel none -noshadow 2>&1 | tee "$XDG_DATA_HOME/tests.log"
 rc=${PIPESTATUS[0]}

@@ -98,6 +98,9 @@ Public Class ChainEditTests
             Assert.Equal(8, opts(copy).Length)
             Assert.Equal(opts(old), opts(copy))
             Assert.Contains("Prefix|<MOD-DIAM>| .", opts(copy))
+            ' The copy of a chain without commands has none either.
+            ChainMenu(h, ChainWith(h, "0"), "Makro duplizieren")
+            Assert.Empty(h.Rows("SELECT ID FROM tblMakroKetteCommand WHERE MakroKetteName = '" & CStr(h.Field("MakroKetteNamePub")) & "'"))
             Assert.Empty(h.Dialogs)
         End Using
     End Sub

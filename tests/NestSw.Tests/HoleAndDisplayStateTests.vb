@@ -44,7 +44,7 @@ Public Class HoleAndDisplayStateTests
             Assert.Equal("0.175.175.1.1.0,5.0,4.0.0", Colour(d, "M6 Bohrung"))
             Assert.Equal("255.255.0.1.1.0,5.0,4.0.0", Colour(d, "M8 Gewinde"))
             Assert.Equal("none", Colour(d, "Durchgang"))
-            Assert.Equal("none", Colour(d, "Ohne Farbe"))
+            Assert.Equal("0.127.255.-1.-1.-1.-1.-1.-1", Colour(d, "Ohne Farbe"))
             Assert.Equal("51.51.51", Colour(d, "Extrude1"))
         End Using
     End Sub

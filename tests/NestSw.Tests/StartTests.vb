@@ -5,12 +5,18 @@ Public Class StartTests
     Public Sub WindowOpensWithMenusAndChainButtonsInTheirGroups()
         Using h As New Harness(Show:=False)
             h.Call("MakroKetteSave", 0L, "Teil Kette", "Yes", "No", "No", "Selected", "0")
+            ' Chains 2 to 9 are empty, so the options of chain 10 must not show in chain 1's tooltip.
+            For i = 2 To 9
+                h.Call("MakroKetteSave", 0L, "Leer", "No", "No", "Yes", "Blatt", "0")
+            Next
             Dim zeichnung = h.NewChain("Zeichnung Struktur", "Blatt")
             h.Call("MakroKetteSave", 0L, "Baugruppe Kette", "No", "Yes", "No", "Dokument", "0")
             h.Form.Show()
             Application.DoEvents()
 
             Assert.Equal(12, h.Form.MainMenuStrip.Items.Count)
+            ' All of them fit in the menu bar (fonts.conf); one that does not is placed nowhere.
+            Assert.All(h.Form.MainMenuStrip.Items.Cast(Of ToolStripItem), Sub(m) Assert.Equal(ToolStripItemPlacement.Main, m.Placement))
             Assert.Contains("Espire Date: 6/2025", h.Form.Text)
             Dim tips = CType(h.Field("_ToolTip1"), ToolTip)
             Dim teil = h.Find(Of FlowLayoutPanel)("FlpTeil").Controls.Cast(Of Button).Single()
