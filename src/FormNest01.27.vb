@@ -14,7 +14,10 @@ Partial Public Class FormNest01
         myCommand.CommandText = "Select * FROM " & Tabele & " WHERE ID = " & Id & ";"
         WertStrAuslesenId = "-x-"
         ' An ID of zero or below returns "-x-" without running the query.
-        If Id <= 0 Then Return WertStrAuslesenId
+        If Id <= 0 Then
+            myConnection.Close()
+            Return WertStrAuslesenId
+        End If
         Try
             Dim sqlReader As SQLiteDataReader
             sqlReader = myCommand.ExecuteReader()
@@ -28,6 +31,7 @@ Partial Public Class FormNest01
                myConnection.State = ConnectionState.Open Then myConnection.Close()
 
         Catch ex As Exception
+            myConnection.Close()
             MessageBox.Show(" WertStrAuslesenId", ex.Message)
         End Try
         Return WertStrAuslesenId
@@ -58,6 +62,7 @@ Partial Public Class FormNest01
                myConnection.State = ConnectionState.Open Then myConnection.Close()
 
         Catch ex As Exception
+            myConnection.Close()
             MessageBox.Show("WertIdMax", ex.Message)
         End Try
         Return WertIdMax
@@ -91,6 +96,7 @@ Partial Public Class FormNest01
                myConnection.State = ConnectionState.Open Then myConnection.Close()
 
         Catch ex As Exception
+            myConnection.Close()
             ' MessageBox.Show takes the text first and the caption second, so ex.Message appears
             ' in the title bar here and in the similar calls.
             MessageBox.Show(WertStrAuslesen, ex.Message)
@@ -120,6 +126,7 @@ Partial Public Class FormNest01
                myConnection.State = ConnectionState.Open Then myConnection.Close()
 
         Catch ex As Exception
+            myConnection.Close()
             MessageBox.Show("WertUpdateStr", ex.Message)
         End Try
         Return WertUpdateStr
@@ -151,6 +158,7 @@ Partial Public Class FormNest01
                myConnection.State = ConnectionState.Open Then myConnection.Close()
 
         Catch ex As Exception
+            myConnection.Close()
             MessageBox.Show("", ex.Message)
         End Try
         Return WertLongAuslesen
@@ -163,12 +171,12 @@ Partial Public Class FormNest01
         myCommand = myConnection.CreateCommand
         WertStrAuslesenx3 = "-x-"
         ' The default statement uses three filters. FieldC = "-x-" reduces it to the FieldA and
-        ' FieldB filters.
+        ' FieldB filters, and FieldB = "-x-" as well to the FieldA filter alone.
         myCommand.CommandText = "SELECT * FROM " & Tabele & " WHERE " & FieldA & " = @FilterA And " & FieldB & " = @FilterB And " & FieldC & " = @FilterC;"
         If FieldB = "-x-" And FieldC = "-x-" Then
             myCommand.CommandText = "SELECT * FROM " & Tabele & " WHERE " & FieldA & " = @FilterA;"
         End If
-        If FieldC = "-x-" Then
+        If FieldC = "-x-" And FieldB <> "-x-" Then
             myCommand.CommandText = "SELECT * FROM " & Tabele & " WHERE " & FieldA & " = @FilterA And " & FieldB & " = @FilterB;"
         End If
         myCommand.Parameters.AddWithValue("@FilterA", FieldFilterA)
@@ -187,6 +195,7 @@ Partial Public Class FormNest01
                myConnection.State = ConnectionState.Open Then myConnection.Close()
 
         Catch ex As Exception
+            myConnection.Close()
             MessageBox.Show(" WertStrAuslesenx3", ex.Message)
         End Try
         Return WertStrAuslesenx3
@@ -220,6 +229,7 @@ Partial Public Class FormNest01
             If myConnection IsNot Nothing AndAlso
                    myConnection.State = ConnectionState.Open Then myConnection.Close()
         Catch ex As Exception
+            myConnection.Close()
             MessageBox.Show("Loeschen_aus_Tbl: " & ex.Message)
         End Try
         Return anz
@@ -245,40 +255,44 @@ Partial Public Class FormNest01
                myConnection.State = ConnectionState.Open Then myConnection.Close()
 
         Catch ex As Exception
+            myConnection.Close()
             MessageBox.Show("DeleteFromTable: " & ex.Message)
         End Try
         Return anz
     End Function
     Private Function DeleteFromTableId(tblName As String, strColumnName As String, IdToDelete As Integer, ConnStr As String) As Long
         Dim anz As Long = 0
+        Dim myConnection As New SQLiteConnection(ConnStr)
         Try
-            Dim myConnection As New SQLiteConnection(ConnStr)
             myConnection.Open()
             Dim myCommand As SQLiteCommand = myConnection.CreateCommand
             ' The ID is written into the statement as a number rather than bound as a parameter.
             myCommand.CommandText = "DELETE FROM " & tblName & " WHERE " & strColumnName & " = " & IdToDelete & ";"
             anz = myCommand.ExecuteNonQuery()
+            myConnection.Close()
         Catch ex As Exception
+            myConnection.Close()
             MessageBox.Show("DeleteFromTableId: " & ex.Message)
         End Try
         Return anz
     End Function
     Private Function DeleteFromTableLike(tblName As String, strColumnName As String, strToDelete As String, ConnStr As String) As Long
         Dim anz As Long = 0
+        Dim myConnection As New SQLiteConnection(ConnStr)
         Try
-            Dim myConnection As New SQLiteConnection(ConnStr)
             myConnection.Open()
             Dim myCommand As SQLiteCommand = myConnection.CreateCommand
             myCommand.CommandText = "DELETE FROM " & tblName & " WHERE " & strColumnName & " Like @Value;"
             ' The trailing % makes this a prefix match: "Abc" removes every row whose column
             ' starts with "Abc". SQLite LIKE ignores case for ASCII letters.
             myCommand.Parameters.AddWithValue("@Value", strToDelete & "%")
-            myCommand.ExecuteNonQuery()
+            anz = myCommand.ExecuteNonQuery()
             myConnection.Close()
 
             If myConnection IsNot Nothing AndAlso
                myConnection.State = ConnectionState.Open Then myConnection.Close()
         Catch ex As Exception
+            myConnection.Close()
             MessageBox.Show("DeleteFromTableLike: " & ex.Message)
         End Try
         Return anz
@@ -298,11 +312,13 @@ Partial Public Class FormNest01
         Dim CreateDefaultSQL1 As String
         Dim CreateDefaultSQL2 As String
         Dim ValueList As New List(Of String)
+        Dim sqlConnectionSchema As SQLiteConnection = Nothing
+        Dim myConnection As SQLiteConnection = Nothing
         Try
             CreateDefaultSQL = "INSERT INTO " & TableName
             CreateDefaultSQL1 = " ("
             CreateDefaultSQL2 = " VALUES( "
-            Dim sqlConnectionSchema = New SQLiteConnection(ConnStr)
+            sqlConnectionSchema = New SQLiteConnection(ConnStr)
             sqlConnectionSchema.Open()
             sqlCommand = sqlConnectionSchema.CreateCommand
             ' Fill loads every row of the table, but only the column list of tables(0) is used
@@ -348,7 +364,7 @@ Partial Public Class FormNest01
 
             CreateDefaultSQL = CreateDefaultSQL & CreateDefaultSQL1 & CreateDefaultSQL2
 
-            Dim myConnection As New SQLiteConnection(ConnStr)
+            myConnection = New SQLiteConnection(ConnStr)
 
             myConnection.Open()
             Dim myCommand As SQLiteCommand = myConnection.CreateCommand
@@ -367,6 +383,8 @@ Partial Public Class FormNest01
                 myConnection = Nothing
             End If
         Catch ex As Exception
+            If sqlConnectionSchema IsNot Nothing Then sqlConnectionSchema.Close()
+            If myConnection IsNot Nothing Then myConnection.Close()
             MessageBox.Show("InsertInTable " & ex.Message & vbNewLine)
         End Try
         Return anz
@@ -391,6 +409,7 @@ Partial Public Class FormNest01
                myConnection.State = ConnectionState.Open Then myConnection.Close()
 
         Catch ex As Exception
+            myConnection.Close()
             MessageBox.Show("TextUpdateId", ex.Message)
         End Try
         Return TextUpdateId
@@ -440,6 +459,7 @@ Partial Public Class FormNest01
 
             ArrayFillAlles = Txt
         Catch ex As Exception
+            myConnection.Close()
             MessageBox.Show("ArrayFillAlles: " & ex.Message)
         End Try
     End Function
