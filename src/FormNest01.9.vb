@@ -109,7 +109,7 @@ Partial Public Class FormNest01
             '------------------------Bemassung Text zentrieren------------------------------------------------
             ArrEnumPub = FunArrEnumWert("Bemassung Text zentrieren", 0, "ArrEnum")
             ArrEnumWertPub = FunArrEnumWert("Bemassung Text zentrieren", 0, "ArrEnumWert")
-            ArrTypPub = FunArrEnumWert("Bemassung Text zentrierenBemassung Text zentrieren", 0, "ArrTyp")
+            ArrTypPub = FunArrEnumWert("Bemassung Text zentrieren", 0, "ArrTyp")
 
             MakroKetteSave(0, "Bemassung Text zentrieren", "No", "No", "Yes", "Selected", "0")
             BefehlInsert(MakroKetteNamePub, "Bemassung Text zentrieren", ArrEnumPub, ArrEnumWertPub, ArrTypPub)
@@ -171,7 +171,7 @@ Partial Public Class FormNest01
             'Bemassung Text zentrieren
             ArrEnumPub = FunArrEnumWert("Bemassung Text zentrieren", 0, "ArrEnum")
             ArrEnumWertPub = FunArrEnumWert("Bemassung Text zentrieren", 0, "ArrEnumWert")
-            ArrTypPub = FunArrEnumWert("Bemassung Text zentrierenBemassung Text zentrieren", 0, "ArrTyp")
+            ArrTypPub = FunArrEnumWert("Bemassung Text zentrieren", 0, "ArrTyp")
             BefehlInsert(MakroKetteNamePub, "Bemassung Text zentrieren", ArrEnumPub, ArrEnumWertPub, ArrTypPub)
 
             'Zeichnung Struktur
@@ -484,6 +484,7 @@ Partial Public Class FormNest01
         Catch ex As Exception
             ' Any exception stops the remaining macros from being created. The method name is put
             ' in front of the message so it is clear which step produced it.
+            Cursor = Cursors.Default
             MessageBox.Show("ErweiterteMakrosErstellen:  " & ex.Message)
         End Try
     End Sub

@@ -667,11 +667,10 @@ Partial Public Class FormNest01
                     ArrSplit(9) = "4" + "÷" + "0~0" + "÷" + " nicht aktualisieren"
                     ArrSplit(10) = "5" + "÷" + "ohne normteile" + "÷" + " Text unten schreiben um zu ändern"
                     ArrSplit(11) = "5" + "÷" + "0~0" + "÷" + " nicht aktualisieren"
-                    ' Position 6 has three rows, two of them identical. Rows are not merged, so
-                    ' intEnum 6 returns both copies.
+                    ' Position 6 has one row for each of the three display states.
                     ArrSplit(12) = "6" + "÷" + "1" + "÷" + " Anzeigestatus 1 Aktiv"
                     ArrSplit(13) = "6" + "÷" + "2" + "÷" + " Anzeigestatus 2 Aktiv"
-                    ArrSplit(14) = "6" + "÷" + "2" + "÷" + " Anzeigestatus 2 Aktiv"
+                    ArrSplit(14) = "6" + "÷" + "3" + "÷" + " Anzeigestatus 3 Aktiv"
                     ArrSplit(15) = "7" + "÷" + "0~0" + "÷" + " nicht aktualisieren"
                     ' The default "AnzSt" is the value of this row.
                     ArrSplit(16) = "7" + "÷" + "AnzSt" + "÷" + " ."
@@ -1067,8 +1066,12 @@ Partial Public Class FormNest01
 
                     ' Variablen mit Inhalten füllen
                     ReDim Preserve ArrHelp(1)
-                    ArrHelp(0) = "Eigenschaften -x-" + "÷" + " ."
+                    ArrHelp(0) = "Eigenschaften -x-" + "÷" + "-x-" + "÷" + " ."
                     ArrHelp(1) = "Eigenschaften Blechdicke" + "÷" + "-x-" + "÷" + " ."
+
+                    ReDim Preserve ArrSplit(1)
+                    ArrSplit(0) = "0" + "÷" + "-x-" + "÷" + " ."
+                    ArrSplit(1) = "1" + "÷" + "-x-" + "÷" + " ."
 
                 Case "Stückliste mit Ansichten verbinden"
                     '################################################################################################################
