@@ -79,6 +79,13 @@ Partial Public Class FormNest01
             Exit Sub
         End If
 
+        ' The copy and log names are made from the part's file name, so an unsaved part is refused
+        ' before anything is changed.
+        If IswModel.GetPathName = "" Then
+            lstNestSw.Items.Add("Teil ist nicht gespeichert!")
+            Exit Sub
+        End If
+
 
         'LogFileOrdner---------------------------------
 
@@ -253,21 +260,23 @@ Partial Public Class FormNest01
                         strNameLayoutSkizze = swFeat2.Name
 
                         With swSketch
-                            swSketchAdress = CType(.GetReferenceEntity(lngSelManBuffReleFac), RefPlane)
-
-                            swFeat3 = swSketchAdress
-                            swSketchDefinition = swFeat3.GetDefinition
-                            ' Selections opened here must be released by ReleaseSelectionAccess
-                            ' before the definition is left.
-                            swSketchDefinition.AccessSelections(IswModel, Nothing)
-
-                            swSketchPtVectArr(0) = swSketchDefinition(0)
-                            swSketchPtVectArr(1) = swSketchDefinition(1)
-                            swSketchPtVectArr(2) = swSketchDefinition(2)
-                            swSketchDefinition.ReleaseSelectionAccess
+                            ' A sketch on a model face, or with no reference, gives Nothing and is
+                            ' passed over.
+                            swSketchAdress = TryCast(.GetReferenceEntity(lngSelManBuffReleFac), RefPlane)
 
                             If IsNothing(swSketchAdress) Then
                             Else
+                                swFeat3 = swSketchAdress
+                                swSketchDefinition = swFeat3.GetDefinition
+                                ' Selections opened here must be released by ReleaseSelectionAccess
+                                ' before the definition is left.
+                                swSketchDefinition.AccessSelections(IswModel, Nothing)
+
+                                swSketchPtVectArr(0) = swSketchDefinition(0)
+                                swSketchPtVectArr(1) = swSketchDefinition(1)
+                                swSketchPtVectArr(2) = swSketchDefinition(2)
+                                swSketchDefinition.ReleaseSelectionAccess
+
                                 ' intFlangeCount indexes three parallel arrays (strSketchName,
                                 ' dblSketchNamePlanePunkte, swSketchName). All three are grown
                                 ' together so they stay the same length. strSketchName holds the
@@ -341,7 +350,7 @@ Partial Public Class FormNest01
             swFeat = swFeat.GetNextFeature
         Loop
         lstNestSw.Items.Add("-")
-        For intFlangeListCount = 0 To intFlangeCount
+        For intFlangeListCount = 0 To intFlangesMax
             lstNestSw.Items.Add("strFlangeName(" & intFlangeListCount & ") = " & strFlangeName(intFlangeListCount))
         Next
         lstNestSw.Items.Add("---------------------------")

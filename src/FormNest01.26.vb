@@ -63,9 +63,10 @@ Partial Public Class FormNest01
                     ' face, then every edge of each loop. lngFeaCnt starts at -1, so the first
                     ' entry goes to index 0.
                     ReDim Preserve vChild(lngFeaCnt)
-                    ' Grows bolIsFliped with vChild, so its indices stay in step with vChild, also
-                    ' for a fillet's copy, which gets none. Direct edges keep the default False.
-                    ReDim Preserve bolIsFliped(lngFeaCnt)
+                    ' Grows bolIsFliped only on the first pass, so its indices stay in step with
+                    ' vChild and the recursive pass keeps the flip states it is given. Direct edges
+                    ' keep the default False.
+                    If bolNeuFeat = True Then ReDim Preserve bolIsFliped(lngFeaCnt)
                     vChild(lngFeaCnt) = vEdges(iEdgi)
                     swEdge = vEdges(iEdgi)
                 Next
@@ -77,7 +78,7 @@ Partial Public Class FormNest01
                     For ii = 0 To varComponenten.GetUpperBound(0)
                         lngFeaCnt = lngFeaCnt + 1
                         ReDim Preserve vChild(lngFeaCnt)
-                        ReDim Preserve bolIsFliped(lngFeaCnt)
+                        If bolNeuFeat = True Then ReDim Preserve bolIsFliped(lngFeaCnt)
                         vChild(lngFeaCnt) = varComponenten(ii)
                         swEdge = varComponenten(ii)
                         If bolNeuFeat = True Then bolIsFliped(lngFeaCnt) = swChFe.GetIsFlipped(swEdge)
@@ -93,7 +94,7 @@ Partial Public Class FormNest01
                     For ii = 0 To varComponenten.GetUpperBound(0)
                         lngFeaCnt = lngFeaCnt + 1
                         ReDim Preserve vChild(lngFeaCnt)
-                        ReDim Preserve bolIsFliped(lngFeaCnt)
+                        If bolNeuFeat = True Then ReDim Preserve bolIsFliped(lngFeaCnt)
                         vChild(lngFeaCnt) = varComponenten(ii)
                         swEdge = varComponenten(ii)
                         If bolNeuFeat = True Then bolIsFliped(lngFeaCnt) = swChFe.GetIsFlipped(swEdge)
@@ -135,6 +136,8 @@ Partial Public Class FormNest01
                         vChild(lngEdgeCnt) = varComponenten(ii)
                     Next ii
                 Next iEdgi
+                ' A fillet has no flip state: bolIsFliped stays False, in step with vChild.
+                ReDim Preserve bolIsFliped(lngEdgeCnt)
 
         End Select
 
@@ -183,7 +186,9 @@ Partial Public Class FormNest01
             End If
 
             ' Lesen
-            Dim feaCopy As IFeature = (IswModel.FeatureManager.InsertFeatureChamfer(0, 0, 0.001, 0.5, 0, 0, 0, 0))
+            ' A chamfer is copied as a new chamfer that takes the original's definition, a fillet as a
+            ' new fillet made from its own definition.
+            Dim feaCopy As IFeature = If(IsNothing(swFilFe), IswModel.FeatureManager.InsertFeatureChamfer(0, 0, 0.001, 0.5, 0, 0, 0, 0), IswModel.FeatureManager.CreateFeature(swFilFe))
             If Not IsNothing(feaCopy) Then
                 feaCopy.ModifyDefinition(swChFe, swModel, Nothing)
                 feaCopy.Name = feaChamferFillet.Name & " LKT"
@@ -266,7 +271,7 @@ Partial Public Class FormNest01
                             intEdgeMatch = intEdgeMatch + 1
                             ReDim Preserve vEdgeLi(intEdgeMatch)
                             ReDim Preserve bolIsFlipedFilSplit(intEdgeMatch)
-                            bolIsFlipedFilSplit(intEdgeMatch) = bolIsFliped(intEdgeMatch)
+                            bolIsFlipedFilSplit(intEdgeMatch) = bolIsFliped(intFacesFound - 1)
 
 
                             vEdgeLi(intEdgeMatch) = swEdge
@@ -372,6 +377,9 @@ Partial Public Class FormNest01
 
             End Select
         End If
+        ' The selection access opened above is released on every path.
+        If IsNothing(swChFe) = False Then swChFe.ReleaseSelectionAccess()
+        If IsNothing(swFilFe) = False Then swFilFe.ReleaseSelectionAccess()
         ' Rebuilds on every path, including recursive calls, so that later feature checks see the
         ' current geometry.
         IswModel.ForceRebuild3(True)

@@ -298,13 +298,19 @@ Namespace SolidWorks.Interop.sldworks
             Return New BoundingBoxFeatureData
         End Function
 
-        ''' <summary>Creates the feature of a definition: a bounding box of the model's size.</summary>
+        ''' <summary>Creates the feature of a definition: a bounding box of the model's size, or a fillet of the
+        ''' definition's size on the selected edges, faces and loops.</summary>
         Public Function CreateFeature(Data As Object) As Object
             If Data Is Nothing Then Return Nothing
             Dim f As New Feature With {.Name = If(TypeOf Data Is BoundingBoxFeatureData, "Bounding Box", "Feature" & Doc.Features.Count + 1), .Definition = Data}
             If TypeOf Data Is BoundingBoxFeatureData Then
                 f.TypeName = "BoundingBoxProfileFeat"
                 f.Box = Doc.BoxIn(Doc.ActiveConfigurationItem.Name)
+            End If
+            If TypeOf Data Is ISimpleFilletFeatureData2 Then
+                Dim s = Doc.SelMgr.Items
+                f.TypeName = "Fillet"
+                f.Definition = New ISimpleFilletFeatureData2 With {.Width = CType(Data, EdgeFeatureData).Width, .Edges = s.OfType(Of Edge).ToArray, .Faces = s.OfType(Of Face2).ToArray, .Loops = s.OfType(Of [Loop]).ToArray}
             End If
             Return Doc.AddFeature(f)
         End Function

@@ -83,6 +83,11 @@ Public Class BlechStepSaveTests
             Dim d = Blech(h, app)
             Dim fillet = Edges(d, "Verrundung1")(0)
             Dim fase = Edges(d, "Fase1")(0)
+            ' A chamfer on a loop whose flipped thickness edge follows a long edge.
+            Dim rand As New [Loop] With {.Doc = d}
+            Dim dick = EdgeOn(d.FindFeature("Basis-Blech"), {0, 0, 1}, T)
+            rand.Edges.AddRange({EdgeOn(d.FindFeature("Basis-Blech"), {1, 0, 0}, 0.05), dick})
+            d.AddFeature(New Feature With {.Name = "Fase2", .TypeName = "Chamfer", .Definition = New ChamferFeatureData With {.Loops = {rand}, .Flipped = New HashSet(Of Object) From {dick}}})
             ' The default export folder: under Mono a drive path lies in the working folder, its backslashes as separators.
             Directory.CreateDirectory("C:/Temp/MakroBox/BlechStepSave/Neutralformate")
             h.Connect(app)
@@ -108,10 +113,13 @@ Public Class BlechStepSaveTests
 
             Assert.True(d.FindFeature("Verrundung1").Suppressed)
             Assert.True(d.FindFeature("Fase1").Suppressed)
-            Assert.Equal({"Chamfer", "Chamfer"}, {d.FindFeature("Verrundung1 LKT").TypeName, d.FindFeature("Fase1 LKT").TypeName})
+            Assert.Equal({"Fillet", "Chamfer"}, {d.FindFeature("Verrundung1 LKT").TypeName, d.FindFeature("Fase1 LKT").TypeName})
             Assert.False(d.FindFeature("Verrundung1 LKT").Suppressed)
             Assert.Equal({fillet}, Edges(d, "Verrundung1 LKT"))
             Assert.Equal({fase}, Edges(d, "Fase1 LKT"))
+            Assert.Equal({dick}, Edges(d, "Fase2 LKT"))
+            Assert.True(CType(d.FindFeature("Fase2 LKT").Definition, ChamferFeatureData).GetIsFlipped(dick))
+            Assert.All({"Verrundung1", "Verrundung1 LKT", "Fase1", "Fase2"}, Sub(n) Assert.False(CType(d.FindFeature(n).Definition, FeatureData).Accessed))
 
             Dim copy = "C:\Temp\MakroBox\BlechStepSave\Neutralformate\Blech_Part.SLDPRT"
             Assert.Equal(copy, d.PathName)
@@ -134,6 +142,9 @@ Public Class BlechStepSaveTests
             h.SetOption(chain, "Export Ordner", "Dokument Ordner")
             h.SetOption(chain, "Export Unterordner", "0~0")
             h.SetOption(chain, "Neues Teil öffnen", "True")
+            ' An edge flange without a bend, and one whose sketch lies on a face of the part.
+            Flange(d, "Kante-Lasche2", "EdgeFlange", {1, 0, 0, 0, 1, 0, 0, 0, 1})
+            CType(Flange(d, "Kante-Lasche3", "EdgeFlange", {1, 0, 0, 0, 1, 0, 0, 0, 1}).SubFeatures(0).SpecificFeature, Sketch).ReferenceEntity = New Face2
             h.Connect(app)
             h.RunChain(chain)
             Dim copy = h.Folder & "\Blech_Part.SLDPRT"
@@ -176,6 +187,12 @@ Public Class BlechStepSaveTests
             Assert.False(d.FindFeature("Fase1").Suppressed)
             Assert.Equal({h.Folder & "\Blech.SLDPRT"}, app.Saved.Values.Select(Function(x) x.PathName))
             Assert.Same(d, app.ActiveDocument)
+
+            d.Configurations.RemoveAt(1)
+            d.PathName = ""
+            run()
+            Assert.Contains("Teil ist nicht gespeichert!", h.Status.Items.Cast(Of String))
+            Assert.Single(d.Configurations)
         End Using
     End Sub
 
