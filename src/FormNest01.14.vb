@@ -36,8 +36,8 @@ Partial Public Class FormNest01
         Try
             For i As Integer = 0 To ArrEnumName.GetUpperBound(0)
                 If ArrEnumName(i) = "Pfeilseite" Then strPfeilSeit = ArrEnumWert(i)
-                ' Dots become commas before CDbl parses with the current culture, so the
-                ' adjustments are read as decimal-comma numbers.
+                ' Dots become commas, and the adjustments are read as decimal-comma numbers
+                ' whatever the system's culture.
                 If ArrEnumName(i) = "Anpassung A0" Then A0 = Replace(ArrEnumWert(i), ".", ",")
                 If ArrEnumName(i) = "Anpassung A1" Then A1 = Replace(ArrEnumWert(i), ".", ",")
                 If ArrEnumName(i) = "Anpassung A2" Then A2 = Replace(ArrEnumWert(i), ".", ",")
@@ -46,13 +46,13 @@ Partial Public Class FormNest01
 
             Next
 
-            ' All five adjustments must be present and numeric. A missing key leaves "", CDbl
-            ' throws, and the method exits before any dimension is touched.
-            DoubA0 = CDbl(A0)
-            DoubA1 = CDbl(A1)
-            DoubA2 = CDbl(A2)
-            DoubA3 = CDbl(A3)
-            DoubA4 = CDbl(A4)
+            ' All five adjustments must be present and numeric. A missing key leaves "", the
+            ' parse throws, and the method exits before any dimension is touched.
+            DoubA0 = Double.Parse(A0, Globalization.CultureInfo.GetCultureInfo("de-DE"))
+            DoubA1 = Double.Parse(A1, Globalization.CultureInfo.GetCultureInfo("de-DE"))
+            DoubA2 = Double.Parse(A2, Globalization.CultureInfo.GetCultureInfo("de-DE"))
+            DoubA3 = Double.Parse(A3, Globalization.CultureInfo.GetCultureInfo("de-DE"))
+            DoubA4 = Double.Parse(A4, Globalization.CultureInfo.GetCultureInfo("de-DE"))
 
         Catch ex As Exception
             lstNestSw.Items.Add("BemassungPfeilseiteEinstellen AnpassungsWerte stimmen nicht !!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!")

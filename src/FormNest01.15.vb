@@ -70,9 +70,9 @@ Partial Public Class FormNest01
                     strHoleFit2 = ArrEnumWert(i)
                 End If
                 If ArrEnumName(i) = "Min Wert" Then
-                    ' CDbl parses with the current culture, so a dot in the input is turned into a
-                    ' comma first. For example, "0.05" becomes "0,05", which reads as 0.05 where
-                    ' the comma is the decimal separator.
+                    ' A dot in the input is turned into a comma first, and the value is read with
+                    ' the comma as decimal separator whatever the system's culture. For example,
+                    ' "0.05" becomes "0,05", which reads as 0.05.
                     strMinValue = Replace(ArrEnumWert(i), ".", ",")
                 End If
                 If ArrEnumName(i) = "Max Wert" Then
@@ -87,8 +87,8 @@ Partial Public Class FormNest01
             Next i
             '==================================================
             Dim lngToleranzTyp As Integer = CInt(strToleranzTyp)
-            Dim dblMinValue As Double = CDbl(strMinValue)
-            Dim dblMaxValue As Double = CDbl(strMaxValue)
+            Dim dblMinValue As Double = Double.Parse(strMinValue, Globalization.CultureInfo.GetCultureInfo("de-DE"))
+            Dim dblMaxValue As Double = Double.Parse(strMaxValue, Globalization.CultureInfo.GetCultureInfo("de-DE"))
             Dim intFitDisplayStyle As Integer = CInt(strFitDisplayStyle)
             ' Only the exact text "True" gives True. Any other text leaves the default False.
             Dim bolShowParenthesis As Boolean
@@ -343,13 +343,15 @@ Partial Public Class FormNest01
                 ' The inner Catch keeps one failing toggle from stopping the remaining entries.
                 Try
                     ' "0~0" means leave this toggle unchanged.
+                    setok = True
                     If Not ArrEnumWert(i) = "0~0" Then
                         setok = IswModel.SetUserPreferenceToggle(bench, bolMode)
                     End If
                 Catch ex As Exception
+                    setok = False
                 End Try
-                ' Entries whose toggle call returned False are logged with value, mode and toggle
-                ' id.
+                ' Entries whose toggle call returned False or threw are logged with value, mode
+                ' and toggle id.
                 If setok = False Then
 
                     lstNestSw.Items.Add("SetDisplay: " & ArrEnumWert(i) & "  " & bolMode & "  " & bench & "    ----------------------- ")

@@ -233,6 +233,12 @@ Public Class DimensionTests
             Assert.Equal("H7", t2.HoleFit)
             Assert.Null(t2.ShaftFit)
             Assert.Equal(0, dd("D3").Dimension.Tolerance.Type)
+
+            ' A culture with a decimal point and a group comma reads the limits the same.
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+            SelectDims(d, "D3")
+            Run(h, d, h.Chain("Bemassung Toleranz -0.5 +0.8"))
+            Assert.Equal(0.0008, dd("D3").Dimension.Tolerance.MaxValue, 12)
         End Using
     End Sub
 
