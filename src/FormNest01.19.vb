@@ -49,7 +49,7 @@ Partial Public Class FormNest01
 
 
         Try
-            ' Set for the API calls below and cleared again at the normal end and in the Catch.
+            ' Set for the API calls below and cleared again at every exit, in the Finally.
             If swApp.CommandInProgress = False Then
                 swApp.CommandInProgress = True
             End If
@@ -143,11 +143,11 @@ Partial Public Class FormNest01
             ' Boolean at its default of False.
             If AnchorPointUse = "False" Then pbAnchor = False
             If AnchorPointUse = "True" Then pbAnchor = True
-            ' The dot becomes a comma before the implicit conversion to Double, so this expects a
-            ' culture that uses a comma as decimal separator. A missing or non-numeric value
-            ' throws and ends in the Catch.
-            pdX = Replace(PosX, ".", ",")
-            pdY = Replace(PosY, ".", ",")
+            ' The dot becomes a comma, and the value is read with the comma as decimal separator
+            ' whatever the system's culture. A missing or non-numeric value throws and ends in
+            ' the Catch.
+            pdX = Double.Parse(Replace(PosX, ".", ","), Globalization.CultureInfo.GetCultureInfo("de-DE"))
+            pdY = Double.Parse(Replace(PosY, ".", ","), Globalization.CultureInfo.GetCultureInfo("de-DE"))
             lAnchorType = AnchorType
             lType = StuecklistTyp
 
@@ -228,10 +228,10 @@ Partial Public Class FormNest01
                             lstNestSw.Items.Add("")
                         End If
                         lstNestSw.SelectedIndex = lstNestSw.Items.Count - 1
-                        ' Restarts from the first feature, because the deleted feature can no
-                        ' longer be used to step on. GetNextFeature below then moves on from
-                        ' there.
-                        firstFeature = IswModel.FirstFeature()
+                        ' After a deletion it restarts from the first feature, because the deleted
+                        ' feature can no longer be used to step on. GetNextFeature below then
+                        ' moves on from there; a BOM that was not deleted is stepped past.
+                        If retVal Then firstFeature = IswModel.FirstFeature()
                     End If
 
                     firstFeature = firstFeature.GetNextFeature()
@@ -349,14 +349,14 @@ Partial Public Class FormNest01
                     Try
                         ' A bad number is reported and replaced by 0, so the result is still
                         ' computed.
-                        AnchorX1 = Replace(ArrParameter(0), ".", ",")
+                        AnchorX1 = Double.Parse(Replace(ArrParameter(0), ".", ","), Globalization.CultureInfo.GetCultureInfo("de-DE"))
                     Catch ex As Exception
                         MessageBox.Show("AnchorX 1 stimmt nicht!!!   " & vbCrLf & ex.Message)
                         AnchorX1 = 0.0
                     End Try
                 End If
                 Try
-                    AnchorX2 = Replace(ArrParameter(1), ".", ",")
+                    AnchorX2 = Double.Parse(Replace(ArrParameter(1), ".", ","), Globalization.CultureInfo.GetCultureInfo("de-DE"))
                 Catch ex As Exception
                     MessageBox.Show("AnchorX 2 stimmt nicht!!!   " & vbCrLf & ex.Message)
                     AnchorX2 = 0.0
@@ -372,14 +372,14 @@ Partial Public Class FormNest01
                     AnchorY1 = swHeight
                 Else
                     Try
-                        AnchorY1 = Replace(ArrParameterY(0), ".", ",")
+                        AnchorY1 = Double.Parse(Replace(ArrParameterY(0), ".", ","), Globalization.CultureInfo.GetCultureInfo("de-DE"))
                     Catch ex As Exception
                         MessageBox.Show("AnchorY 1 stimmt nicht!!!   " & vbCrLf & ex.Message)
                         AnchorY1 = 0.0
                     End Try
                 End If
                 Try
-                    AnchorY2 = Replace(ArrParameterY(1), ".", ",")
+                    AnchorY2 = Double.Parse(Replace(ArrParameterY(1), ".", ","), Globalization.CultureInfo.GetCultureInfo("de-DE"))
                 Catch ex As Exception
                     MessageBox.Show("AnchorY 2 stimmt nicht!!!   " & vbCrLf & ex.Message)
                     AnchorY2 = 0.0
@@ -531,6 +531,8 @@ Partial Public Class FormNest01
             End If
 
             lstNestSw.Items.Add("StueckListeEin: ::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::  " & ex.Message)
+        Finally
+            If swApp.CommandInProgress = True Then swApp.CommandInProgress = False
         End Try
 
 

@@ -165,6 +165,8 @@ Namespace SolidWorks.Interop.sldworks
         Public Suppressed As Boolean
         Public Visible As Boolean = True
         Public ExcludeFromCutList As Boolean
+        ''' <summary>A locked feature cannot be deleted.</summary>
+        Public Locked As Boolean
         Public MaterialValues As New Dictionary(Of String, Double())
         Public Box As Double()
 

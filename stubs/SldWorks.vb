@@ -272,12 +272,15 @@ Namespace SolidWorks.Interop.sldworks
             Next
         End Sub
 
-        ''' <summary>Deletes the selected annotations, features and views.</summary>
+        ''' <summary>Deletes the selected annotations, features and views; False when a selected feature is locked and stays.</summary>
         Public Function EditDelete() As Boolean
+            Dim deleted = True
             For Each o In SelMgr.Items.ToArray
                 If TypeOf o Is Annotation Then
                     Dim a = CType(o, Annotation)
                     If a.Owner IsNot Nothing Then a.Owner.Annotations.Remove(a)
+                ElseIf TypeOf o Is Feature AndAlso CType(o, Feature).Locked Then
+                    deleted = False
                 ElseIf TypeOf o Is Feature Then
                     Features.Remove(CType(o, Feature))
                 ElseIf TypeOf o Is View Then
@@ -286,7 +289,7 @@ Namespace SolidWorks.Interop.sldworks
                 End If
             Next
             ClearSelection2(True)
-            Return True
+            Return deleted
         End Function
 
         Public Function ClearSelection2(All As Boolean) As Boolean

@@ -79,6 +79,25 @@ Public Class BomTests
     End Sub
 
     <Fact>
+    Public Sub StuecklisteEinfuegenStepsPastABomThatCannotBeDeleted()
+        Using h As New Harness()
+            h.BuildPresets()
+            Dim v As IView() = Nothing
+            Dim d = Drawing(v)
+            Dim locked = Bom(v(3)).BomFeature
+            locked.Locked = True
+            Bom(v(4))
+            v(0).SelectInDoc(False)
+
+            Run(h, d, h.Chain("Stückliste Einfügen"))
+
+            Assert.Equal(2, Boms(d).Count)
+            Assert.Same(locked, Boms(d).First())
+            Assert.Same(v(0), Boms(d).Last().Table.View)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub StuecklisteEinfuegenForDokumentKeepsOldBomsAndLinksAcrossSheetsPastAnEmptyOne()
         Using h As New Harness()
             Dim v As IView() = Nothing
@@ -109,9 +128,11 @@ Public Class BomTests
             Dim d = Drawing(v)
             Dim chain = h.NewChain("Stückliste Einfügen", "Blatt")
             Run(h, d, chain)
+            Assert.False(d.App.CommandInProgress)
             h.SetOption(chain, "TableTemplate", Template & ".fehlt")
             v(0).SelectInDoc(False)
             Run(h, d, chain)
+            Assert.False(d.App.CommandInProgress)
 
             Assert.Empty(Boms(d))
             Assert.Equal(2, h.Dialogs.Count)
