@@ -193,8 +193,9 @@ Partial Public Class FormNest01
             Dim scaleDecimal As Double
             ' View names, scales and positions are captured before the sheet is changed, because
             ' after SetupSheet5 and SetSize the old sheet size is gone. Positions are kept as
-            ' fractions of the old size.
-            If strAnsichtmassAnpassen = "True" Then
+            ' fractions of the old size. Every view setting the "Blatt" branch below acts on
+            ' captures them.
+            If strAnsichtmassAnpassen = "True" Or strAnsichtmassAnpassen = "Vergr" Or strAnsichtmassAnpassen = "Verkl" Or strAnsichtmassAnpassen = "False" Then
                 If Not IsNothing(VieEnumName) Then
                     For Each objView As Object In VieEnumName
                         Dim iView As SolidWorks.Interop.sldworks.IView = CType(objView, SolidWorks.Interop.sldworks.IView)
@@ -346,11 +347,11 @@ Partial Public Class FormNest01
                     For i = 0 To ArrViews.GetUpperBound(0)
                         lstNestSw.Items.Add("View.GetName2  " & ArrViews(i).GetName2)
                         arrScaleRatio = ArrViews(i).ScaleRatio
+                        intMasstabIndex0 = 0
                         For j = 0 To 7
-                            ' intMasstabIndex0 is not reset for each view, so a denominator
-                            ' outside the table ranges reuses the index found for the previous
-                            ' view. Unless the view setting is "Vergr" or "Verkl", the step from
-                            ' the sheet logic is used.
+                            ' intMasstabIndex0 is reset for each view, so a denominator outside
+                            ' the table ranges gives index 0, as for the sheet. Unless the view
+                            ' setting is "Vergr" or "Verkl", the step from the sheet logic is used.
                             If arrScaleRatio(1) >= arrMasstabArr(j) And arrScaleRatio(1) < arrMasstabArr(j + 1) Then
                                 intMasstabIndex0 = j
                             End If
@@ -379,12 +380,12 @@ Partial Public Class FormNest01
                         For Each objView As Object In VieEnumName
                             Dim iView As SolidWorks.Interop.sldworks.IView = CType(objView, SolidWorks.Interop.sldworks.IView)
                             ' A view is changed only if it was captured above. That means it was
-                            ' visible and "Ansichtmaßstab anpassen" was "True". z indexes all the
-                            ' captured arrays in step.
+                            ' visible and "Ansichtmaßstab anpassen" was "True", "Vergr", "Verkl" or
+                            ' "False". z indexes all the captured arrays in step.
                             For z As Integer = 0 To strUniqueName.GetUpperBound(0)
                                 If iView.GetUniqueName = strUniqueName(z) Then
                                     lstNestSw.Items.Add("View.GetName2  " & iView.GetName2)
-                                    intMasstabIndex1 = 0
+                                    intMasstabIndex0 = 0
 
                                     ' CInt rounds the captured denominator to a whole number
                                     ' before the table lookup.

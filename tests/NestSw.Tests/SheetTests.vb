@@ -120,6 +120,22 @@ Public Class SheetTests
     End Sub
 
     <Fact>
+    Public Sub BlattEinstellungOnTheSheetStepsAndMovesViewsByTheViewSetting()
+        Using h As New Harness()
+            Dim chain = h.NewChain("Blatt Einstellung", "Blatt")
+            h.SetOption(chain, "Blatt Grosse", "4")
+            h.SetOption(chain, "Ansichtmaßstab anpassen", "Vergr")
+            Dim d = Drawing(h)
+            h.RunChain(chain)
+
+            ' A3 to A4: the own-scale view goes one step toward 1:1 and keeps its place relative to the sheet.
+            Dim v1 = d.FindView("Ansicht1")
+            Assert.Equal(New Double() {1, 2}, v1.ScaleRatioValue)
+            Assert.Equal(0.5 * 0.297, v1.PositionValue(0), 6)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub BlattEinstellungWithMissingTemplateStopsAndLeavesTheSheet()
         Using h As New Harness()
             Dim chain = h.NewChain("Blatt Einstellung", "Blatt")
