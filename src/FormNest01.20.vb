@@ -15,7 +15,7 @@ Partial Public Class FormNest01
         Try
 
             ' CommandInProgress is held True during the batch of API calls. It is set back to
-            ' False at the end and in the Catch.
+            ' False at every exit, in the Finally.
             If swApp.CommandInProgress = False Then
                 swApp.CommandInProgress = True
             End If
@@ -137,6 +137,8 @@ Partial Public Class FormNest01
                 swApp.CommandInProgress = False
             End If
             lstNestSw.Items.Add("MittelKreuze: ::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::::  " & ex.Message)
+        Finally
+            If swApp.CommandInProgress = True Then swApp.CommandInProgress = False
         End Try
 
     End Sub

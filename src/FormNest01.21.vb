@@ -550,14 +550,22 @@ Partial Public Class FormNest01
             Dim gapWidth As Integer = dblSheetWidth - dblax(0) - dblax(1)
             Dim gapHeight As Integer = dblSheetHeight - dbltx(0) - dbltx(2)
             ' If a quarter-sheet margin plus the two views no longer fits in either direction, the
-            ' sheet goes one entry coarser. The fourth view stays one entry coarser still.
+            ' sheet goes one entry coarser, at most to 1:200, so that the fourth view can stay one
+            ' entry coarser still. The views are then measured again at the new scale.
             If dblSheetWidth / 4 + dblax(0) + dblax(1) > dblSheetWidth Or
             dblSheetHeight / 4 + dbltx(0) + dbltx(2) > dblSheetHeight Then
-                intScIndex += 1
+                If intScIndex < 7 Then intScIndex += 1
                 If swSheet.SetScale(1, ScaleArrayDrw(intScIndex), True, True) = False Then MessageBox.Show("SetScale = False")
                 lstNestSw.Items.Add("  intScIndex:     " & intScIndex)
                 ArrViews(3).ScaleDecimal = 1 / ScaleArrayDrw(intScIndex + 1)
                 IswDrawing.EditRebuild()
+                For i As Integer = 0 To 2
+                    Outline = ArrViews(i).GetOutline
+                    dblax(i) = Int((Outline(2) - Outline(0)) * 1000)
+                    dbltx(i) = Int((Outline(3) - Outline(1)) * 1000)
+                Next
+                gapWidth = dblSheetWidth - dblax(0) - dblax(1)
+                gapHeight = dblSheetHeight - dbltx(0) - dbltx(2)
             End If
             '\ Die erste ansicht soll in der oberen Linkbox der Seite----------------------------------------
 
@@ -726,11 +734,18 @@ Partial Public Class FormNest01
                     gapHeight = dblSheetHeight - dbltx(0) - dbltx(2)
                     If dblSheetWidth / 4 + dblax(0) + dblax(1) > dblSheetWidth Or
                     dblSheetHeight / 4 + dbltx(0) + dbltx(2) > dblSheetHeight Then
-                        intScIndex += 1
+                        If intScIndex < 7 Then intScIndex += 1
                         If swSheet.SetScale(1, ScaleArrayDrw(intScIndex), True, True) = False Then MessageBox.Show("SetScale = False")
                         lstNestSw.Items.Add("  intScIndex:     " & intScIndex)
                         ArrViews(3).ScaleDecimal = 1 / ScaleArrayDrw(intScIndex + 1)
                         IswDrawing.EditRebuild()
+                        For i As Integer = 0 To 2
+                            Outline = ArrViews(i).GetOutline
+                            dblax(i) = Int((Outline(2) - Outline(0)) * 1000)
+                            dbltx(i) = Int((Outline(3) - Outline(1)) * 1000)
+                        Next
+                        gapWidth = dblSheetWidth - dblax(0) - dblax(1)
+                        gapHeight = dblSheetHeight - dbltx(0) - dbltx(2)
                     End If
                     '\ Die erste ansicht soll in der oberen Linkbox der Seite----------------------------------------
 
