@@ -193,8 +193,8 @@ Partial Public Class FormNest01
             Dim scaleDecimal As Double
             ' View names, scales and positions are captured before the sheet is changed, because
             ' after SetupSheet5 and SetSize the old sheet size is gone. Positions are kept as
-            ' fractions of the old size. Every view setting the "Blatt" branch below acts on
-            ' captures them.
+            ' fractions of the old size. They are captured for each view setting that the
+            ' "Blatt" branch below acts on.
             If strAnsichtmassAnpassen = "True" Or strAnsichtmassAnpassen = "Vergr" Or strAnsichtmassAnpassen = "Verkl" Or strAnsichtmassAnpassen = "False" Then
                 If Not IsNothing(VieEnumName) Then
                     For Each objView As Object In VieEnumName
