@@ -169,6 +169,7 @@ Partial Public Class FormNest01
     End Sub
 
     Private Sub MakroKetteCopy(strMakroKetteNameAlt As String, Id As Long)
+        Dim cnx As SQLiteConnection = Nothing
         Try
             Me.Cursor = Cursors.WaitCursor
             ' " ID hhmmss" is appended so the copy's text differs from the source, for example
@@ -208,7 +209,7 @@ Partial Public Class FormNest01
             Dim arrSort As Array = ArrayFillAlles(ConnString, "tblMakroKetteCommand", "Sort", "MakroKetteName",
                                                   strMakroKetteNameAlt, "-x-", "-x-", "ID")
             Dim sbQuery As Object
-            Dim cnx As New SQLiteConnection(ConnString)
+            cnx = New SQLiteConnection(ConnString)
             cnx.Open()
             Dim command As SQLiteCommand = cnx.CreateCommand()
 
@@ -266,6 +267,7 @@ Partial Public Class FormNest01
             MakroKetteEin("TsmMakro")
             Me.Cursor = Cursors.Default
         Catch ex As Exception
+            If cnx IsNot Nothing Then cnx.Close()
             Me.Cursor = Cursors.Default
             MessageBox.Show("MakroKetteCopy: " & ex.Message)
         End Try
@@ -332,9 +334,9 @@ Partial Public Class FormNest01
             Select Case itemCliked
                 Case "MakroKette duplizieren"
                     Dim strMakroKetteNameAlt As String = stTree(1)
-                    Dim Id As Integer = WertLongAuslesen(ConnString, "tblMakroKette", "MakroKetteName", MakroKetteNamePub,
+                    Dim Id As Integer = WertLongAuslesen(ConnString, "tblMakroKette", "MakroKetteName", strMakroKetteNameAlt,
                                                          "-x-", "-x-", "ID")
-                    MakroKetteCopy(MakroKetteNamePub, Id)
+                    MakroKetteCopy(strMakroKetteNameAlt, Id)
                 Case "MakroKette löschen"
                     Dim MakroKetteNameLk As String = stTree(1)
                     Dim Id As Integer = WertLongAuslesen(ConnString, "tblMakroKette", "MakroKetteName", MakroKetteNameLk,

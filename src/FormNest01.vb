@@ -84,9 +84,10 @@ Partial Public Class FormNest01
         Dim Doc As SW.IModelDoc2
         Doc = CType(swApp.ActiveDoc, SW.IModelDoc2)
         Dim DokumentName As String = Doc.GetPathName
+        ' An unsaved document has an empty path and no file to take a preview from.
+        If DokumentName = "" Then Exit Sub
         ' Dropping the last six characters keeps the dot of a six-letter extension, so
-        ' "C:\a\teil.SLDPRT" becomes "C:\a\teil.BMP". A path shorter than six characters, such as
-        ' the empty path of an unsaved document, makes Left throw.
+        ' "C:\a\teil.SLDPRT" becomes "C:\a\teil.BMP".
         Dim Ausgabebilddatei As String = Strings.Left(DokumentName, Len(DokumentName) - 6) & "BMP"
         Dim createdFileName As Boolean
         createdFileName = swApp.GetPreviewBitmapFile(DokumentName, "Standard", Ausgabebilddatei)
@@ -562,19 +563,18 @@ Partial Public Class FormNest01
             intScreens -= 1
 
             For i = 0 To intScreens
-                ' intFormScreen ends as one plus the index of the last screen whose horizontal
-                ' span holds Me.Left. Load sets Left to 20 beforehand, so this finds the screen
-                ' containing X=20.
+                ' intFormScreen ends as the index of the last screen whose horizontal span holds
+                ' Me.Left. Load sets Left to 20 beforehand, so this finds the screen containing
+                ' X=20.
                 If (Me.Left >= lngLeft(i)) And CLng(Me.Left) < (CLng(lngLeft(i)) + CLng(lngBre(i))) Then
-                    intFormScreen = i + 1
+                    intFormScreen = i
                 End If
             Next
 
             Select Case setTing.BildschirmToOpen
                 Case "0"
                     ' The value is used directly as an array index and falls back to 0 when it
-                    ' passes the last index. With one monitor at X=0, the match at i=0 gives 1,
-                    ' which exceeds 0, so index 0 is used.
+                    ' passes the last index.
                     If intFormScreen > intScreens Then intFormScreen = 0
                     Me.Left = CInt(lngLeft(intFormScreen) + 20)
                     Me.Top = CInt(lngTop(intFormScreen) + 20)

@@ -106,7 +106,11 @@ Namespace SolidWorks.Interop.sldworks
             Return New MathUtility
         End Function
 
+        ''' <summary>The bitmap files that GetPreviewBitmapFile was asked to write, in order.</summary>
+        Public Previews As New List(Of String)
+
         Public Function GetPreviewBitmapFile(Document As String, Configuration As String, Bitmap As String) As Boolean
+            Previews.Add(Bitmap)
             Return False
         End Function
 

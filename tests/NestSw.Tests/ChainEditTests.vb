@@ -298,6 +298,21 @@ Public Class ChainEditTests
     End Sub
 
     <Fact>
+    Public Sub TreeMenuDuplicatesTheRightClickedChainOfTheTreeOfAllChains()
+        Using h As New Harness()
+            ChainWith(h, "0", "Bemassung Text")
+            Edit(h, "Bemassung Pfeile Typ")
+            ' A double-click in the command list on no command shows the tree of all chains.
+            TreeMenu(h, Tree(h).Nodes(0), "Befehl einfügen")
+            Raise(h.Find(Of ListBox)("LstBefehls"), "OnDoubleClick", EventArgs.Empty)
+            Assert.Equal(2, Tree(h).Nodes.Count)
+            TreeMenu(h, Tree(h).Nodes(0), "MakroKette duplizieren")
+            Dim copy = CStr(h.Field("MakroKetteNamePub"))
+            Assert.Equal({"Bemassung Text"}, h.Rows("SELECT CommandName FROM tblMakroKetteCommand WHERE MakroKetteName = '" & copy & "'").Select(Function(r) CStr(r(0))))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TreeMenuExpandsAndCollapsesNodes()
         Using h As New Harness()
             Edit(h, "Bemassung Text", "Bemassung Pfeile Typ")

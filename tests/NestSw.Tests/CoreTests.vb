@@ -66,6 +66,19 @@ Public Class CoreTests
     End Sub
 
     <Fact>
+    Public Sub PreviewAsksForNoBitmapOfAnUnsavedDocument()
+        Using h As New Harness()
+            Dim app = Host(h)
+            app.AddDocument(New DrawingDoc With {.DocType = 1, .Title = "Teil1"})
+            h.Call("Sb_todo")
+            Assert.Empty(app.Previews)
+            app.AddDocument(New DrawingDoc With {.DocType = 1, .PathName = "C:\a\teil.SLDPRT"})
+            h.Call("Sb_todo")
+            Assert.Equal({"C:\a\teil.BMP"}, app.Previews)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ActivatedDocWithoutDocumentOrWithoutHostReadsNothing()
         Using h As New Harness()
             Host(h)
