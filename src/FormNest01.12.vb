@@ -28,6 +28,7 @@ Partial Public Class FormNest01
                 ContextMenuMakroKette.Items.Add("Makro duplizieren")
                 ContextMenuMakroKette.Items.Add("Makro entfernen")
                 MakroKetteNamePub = CStr(sender.name)
+                Me.Cursor = Cursors.Default
                 Return
             End If
             ' ActivateSolidWorks sets SolidWorksDa. The list briefly turns red for one second as a
@@ -90,6 +91,9 @@ Partial Public Class FormNest01
                     End If
                 Catch ex As Exception
                     MessageBox.Show(" NeuMakroKette_Code Date auslesen:   " & vbCrLf & ex.Message)
+                    If reader IsNot Nothing Then reader.Close()
+                    conn.Close()
+                    Me.Cursor = Cursors.Default
                     Return
                 End Try
 

@@ -39,9 +39,13 @@ Partial Public Class FormNest01
                 ActDocTyp = IswModel.GetType
                 ActDocPath = IswModel.GetPathName
                 strActDocOrdner = "-x-"
+                ActDocNameExt = "-x-"
+                ActDocName = "-x-"
+                ActDocExt = "-x-"
 
                 ' An unsaved document has an empty path, so there is one element, i is 0 and the
-                ' folder stays "-x-". "C:\Proj\Bolt.SLDPRT" gives the folder "C:\Proj".
+                ' folder, name and extension stay "-x-". "C:\Proj\Bolt.SLDPRT" gives the folder
+                ' "C:\Proj".
                 Dim s As String() = ActDocPath.Split("\")
                 Dim i As Integer = s.GetUpperBound(0)
                 If i > 0 Then
@@ -92,15 +96,15 @@ Partial Public Class FormNest01
         lstNestSw.Items.Add("My SolidWorks ID: " & intSwId)
         Dim MyProcess() As Process = Process.GetProcessesByName("SldWorks")
         lstNestSw.Items.Add("SolidWorks Instanze Anzahl: " & MyProcess.Length)
-        lstNestSw.SelectedItem = lstNestSw.Items.Count - 1
+        lstNestSw.SelectedIndex = lstNestSw.Items.Count - 1
         For n As Integer = 0 To MyProcess.Length - 1
             lstNestSw.Items.Add("Process: " & n & " Id: " & MyProcess(n).Id)
         Next
 
         If (bolSwAktiv = True And intSwId <> 0) Then
             Try
-                ' GetActiveObject throws when no instance is registered. The empty Catch then
-                ' leaves swApp and the colours as they were, and the result stays False.
+                ' GetActiveObject throws when no instance is registered. The Catch then lets go
+                ' of swApp and shows the colours of no connection, and the result stays False.
                 swApp = TryCast(Marshal.GetActiveObject(strSwId), ISldWorks)
                 If IsNothing(swApp) Then
                     intSwId = 0
@@ -132,8 +136,9 @@ Partial Public Class FormNest01
                     End If
                 End If
                 lstNestSw.Items.Add(" ")
-                lstNestSw.SelectedItem = lstNestSw.Items.Count - 1
+                lstNestSw.SelectedIndex = lstNestSw.Items.Count - 1
             Catch ex As Exception
+                SolidWorksSetNothing()
             End Try
         Else
             Try
@@ -152,12 +157,12 @@ Partial Public Class FormNest01
                     MenuStripMakroKette.BackColor = Color.SkyBlue
                 End If
                 lstNestSw.Items.Add(" ")
-                lstNestSw.SelectedItem = lstNestSw.Items.Count - 1
+                lstNestSw.SelectedIndex = lstNestSw.Items.Count - 1
             Catch ex As Exception
             End Try
         End If
         lstNestSw.Items.Add("")
-        lstNestSw.SelectedItem = lstNestSw.Items.Count - 1
+        lstNestSw.SelectedIndex = lstNestSw.Items.Count - 1
 
     End Function
 

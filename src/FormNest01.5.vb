@@ -28,7 +28,12 @@ Partial Public Class FormNest01
         Dim lstMakroKette As ListBox
 
         ' Old groups and their tooltips are removed before rebuilding. Otherwise repeated calls
-        ' would stack groups and the tooltip would keep entries for buttons no longer shown.
+        ' would stack groups and the tooltip would keep entries for buttons no longer shown. The
+        ' removed controls are disposed, except the status list, which stays in use until the
+        ' new one below replaces it.
+        For Each c As Control In flpNestSw.Controls.Cast(Of Control).ToArray()
+            If c IsNot lstNestSw Then c.Dispose()
+        Next
         flpNestSw.Controls.Clear()
 
         ToolTip1.RemoveAll()
@@ -570,6 +575,7 @@ Partial Public Class FormNest01
             lstMakroKette.Height = lstHeight
             Me.Cursor = Cursors.Default
         Catch ex As Exception
+            conn.Close()
             Me.Cursor = Cursors.Default
             MessageBox.Show("MakroKetteEin: " & ex.Message)
         End Try
@@ -634,6 +640,7 @@ Partial Public Class FormNest01
                     End If
                 End If
             Catch ex As Exception
+                conn.Close()
                 MessageBox.Show("MakroKetteEin: " & ex.Message)
             End Try
 

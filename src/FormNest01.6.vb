@@ -36,7 +36,11 @@ Partial Public Class FormNest01
             ' This needs the panel built by MakroKetteTreeView. Without it, indexing the empty
             ' Find result raises into the outer Catch.
             KonNameFlp = CType(flpNestSw.Controls.Find("FlpMakroKette", True)(0), FlowLayoutPanel)
-            ' The panel is cleared before the name check below, so a mismatch leaves it empty.
+            ' The panel is cleared before the name check below, so a mismatch leaves it empty. The
+            ' boxes of the node shown before are disposed.
+            For Each c As Control In KonNameFlp.Controls.Cast(Of Control).ToArray()
+                c.Dispose()
+            Next
             KonNameFlp.Controls.Clear()
             ' This is the unit for label widths, e.g. width 600 gives 600 / 6 - 8 = 92.
             Dim L6 As Long = (KonNameFlp.Width / 6) - 8
@@ -206,6 +210,7 @@ Partial Public Class FormNest01
 
             Cursor = Cursors.Default
         Catch ex As Exception
+            Cursor = Cursors.Default
             MessageBox.Show("TreViewMakroKette_AfterSelect:  " & ex.Message)
         End Try
 
@@ -232,6 +237,7 @@ Partial Public Class FormNest01
             }
             ' Errors are only shown in a message box. The caller continues without the button.
             With btn
+                .FlatStyle = FlatStyle.Flat
                 .FlatAppearance.BorderSize = 3
                 .FlatAppearance.BorderColor = Color.Blue
                 FlowPan.Controls.Add(btn)
@@ -410,9 +416,8 @@ Partial Public Class FormNest01
             lstNestSw.Items.Add("  ")
             lstNestSw.SelectedIndex = lstNestSw.Items.Count - 1
 
-            ' With no chains loaded, TopNode is Nothing. The call then raises, and the Catch below
-            ' shows the message.
-            TreeViewMKPub.TopNode.ExpandAll()
+            ' Every chain loaded is expanded; with none loaded there is nothing to expand.
+            TreeViewMKPub.ExpandAll()
 
 
         Catch ex As Exception

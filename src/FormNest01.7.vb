@@ -117,8 +117,9 @@ Partial Public Class FormNest01
                     Dim textBoxesA As Array = flpNestSw.Controls.Find("FlpMakroKette", True)
                     Dim MKID As FlowLayoutPanel = CType(textBoxesA(0), FlowLayoutPanel)
                     Dim IDMK As TextBox = CType(MKID.Controls.Find("ID", True)(0), TextBox)
-                    ' The row updated is the one named by the chain's ID box, not a field of the
-                    ' selected node. The box must hold an integer or the save is skipped.
+                    ' The row updated is the one named by the ID box, which the option panel fills
+                    ' with the selected option's row ID. The box must hold an integer or the save
+                    ' is skipped.
                     Dim IDMKDouble As Int64 = CType(IDMK.Text, Int64)
                     Dim arr As String() = Split(ObjTxt, "÷")
                     Dim EnumWert As String = Trim(arr(0))
