@@ -18,10 +18,11 @@ Partial Public Class FormNest01
             ' Every click first clears flpNestSw and builds a new flpTeil, so only one settings
             ' view exists at a time. This also applies to the cases that only save a value. The
             ' removed controls are disposed, except the status list, which is put back below.
-            For Each c As Control In flpNestSw.Controls.Cast(Of Control).ToArray()
+            Dim alt As Control() = flpNestSw.Controls.Cast(Of Control).ToArray()
+            flpNestSw.Controls.Clear()
+            For Each c As Control In alt
                 If c IsNot lstNestSw Then c.Dispose()
             Next
-            flpNestSw.Controls.Clear()
             Dim flpTeil As New FlowLayoutPanel
             flpNestSw.Controls.Add(flpTeil)
             flpTeil.Name = "FlpTeil"

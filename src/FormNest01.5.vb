@@ -31,10 +31,11 @@ Partial Public Class FormNest01
         ' would stack groups and the tooltip would keep entries for buttons no longer shown. The
         ' removed controls are disposed, except the status list, which stays in use until the
         ' new one below replaces it.
-        For Each c As Control In flpNestSw.Controls.Cast(Of Control).ToArray()
+        Dim alt As Control() = flpNestSw.Controls.Cast(Of Control).ToArray()
+        flpNestSw.Controls.Clear()
+        For Each c As Control In alt
             If c IsNot lstNestSw Then c.Dispose()
         Next
-        flpNestSw.Controls.Clear()
 
         ToolTip1.RemoveAll()
 

@@ -38,10 +38,11 @@ Partial Public Class FormNest01
             KonNameFlp = CType(flpNestSw.Controls.Find("FlpMakroKette", True)(0), FlowLayoutPanel)
             ' The panel is cleared before the name check below, so a mismatch leaves it empty. The
             ' boxes of the node shown before are disposed.
-            For Each c As Control In KonNameFlp.Controls.Cast(Of Control).ToArray()
+            Dim alt As Control() = KonNameFlp.Controls.Cast(Of Control).ToArray()
+            KonNameFlp.Controls.Clear()
+            For Each c As Control In alt
                 c.Dispose()
             Next
-            KonNameFlp.Controls.Clear()
             ' This is the unit for label widths, e.g. width 600 gives 600 / 6 - 8 = 92.
             Dim L6 As Long = (KonNameFlp.Width / 6) - 8
             Select Case strKontext
