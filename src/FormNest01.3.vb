@@ -16,8 +16,13 @@ Partial Public Class FormNest01
         Dim ItemNaam As String = e.ClickedItem.Name
         Try
             ' Every click first clears flpNestSw and builds a new flpTeil, so only one settings
-            ' view exists at a time. This also applies to the cases that only save a value.
+            ' view exists at a time. This also applies to the cases that only save a value. The
+            ' removed controls are disposed, except the status list, which is put back below.
+            Dim alt As Control() = flpNestSw.Controls.Cast(Of Control).ToArray()
             flpNestSw.Controls.Clear()
+            For Each c As Control In alt
+                If c IsNot lstNestSw Then c.Dispose()
+            Next
             Dim flpTeil As New FlowLayoutPanel
             flpNestSw.Controls.Add(flpTeil)
             flpTeil.Name = "FlpTeil"

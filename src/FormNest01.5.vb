@@ -28,8 +28,14 @@ Partial Public Class FormNest01
         Dim lstMakroKette As ListBox
 
         ' Old groups and their tooltips are removed before rebuilding. Otherwise repeated calls
-        ' would stack groups and the tooltip would keep entries for buttons no longer shown.
+        ' would stack groups and the tooltip would keep entries for buttons no longer shown. The
+        ' removed controls are disposed, except the status list, which stays in use until the
+        ' new one below replaces it.
+        Dim alt As Control() = flpNestSw.Controls.Cast(Of Control).ToArray()
         flpNestSw.Controls.Clear()
+        For Each c As Control In alt
+            If c IsNot lstNestSw Then c.Dispose()
+        Next
 
         ToolTip1.RemoveAll()
 
@@ -570,6 +576,7 @@ Partial Public Class FormNest01
             lstMakroKette.Height = lstHeight
             Me.Cursor = Cursors.Default
         Catch ex As Exception
+            conn.Close()
             Me.Cursor = Cursors.Default
             MessageBox.Show("MakroKetteEin: " & ex.Message)
         End Try
@@ -634,6 +641,7 @@ Partial Public Class FormNest01
                     End If
                 End If
             Catch ex As Exception
+                conn.Close()
                 MessageBox.Show("MakroKetteEin: " & ex.Message)
             End Try
 
