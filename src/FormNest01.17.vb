@@ -23,12 +23,13 @@ Partial Public Class FormNest01
 
             Cursor = Cursors.WaitCursor
             ' CommandInProgress tells SolidWorks that an outside command is running, which speeds
-            ' up a series of API calls. The catch block also clears it.
+            ' up a series of API calls. The early exits and the catch block also clear it.
             If swApp.CommandInProgress = False Then swApp.CommandInProgress = True
 
             ' Type 1 is a part; this routine works only on parts.
             If ActDocTyp <> 1 Then
                 MessageBox.Show("Nur für SLDPRT !!!")
+                If swApp.CommandInProgress = True Then swApp.CommandInProgress = False
                 Me.Cursor = Cursors.Default
                 Exit Sub
             End If
@@ -37,6 +38,7 @@ Partial Public Class FormNest01
 
             Feat = IswModel.FirstFeature
             If Feat Is Nothing Then
+                If swApp.CommandInProgress = True Then swApp.CommandInProgress = False
                 Me.Cursor = Cursors.Default
                 Exit Sub
             End If
@@ -219,8 +221,8 @@ Partial Public Class FormNest01
                     End If
 
                 Case 3 'sldrwd
-                    ReDim Preserve ArrConf(0)
-                    ArrConf(0) = ""
+                    ReDim Preserve ArrKonf(0)
+                    ArrKonf(0) = ""
 
                 Case Else
                     MessageBox.Show("Dokument Typ unbekant !!!")

@@ -161,6 +161,11 @@ Public Class PropertyTests
             Assert.Equal(1, prt.Rebuilds)
             Assert.False(app.CommandInProgress)
             Assert.Contains("Feature name: Folder3", h.Status.Items.Cast(Of String))
+            ' Refused where no part is active, it leaves no command in progress.
+            Doc(app, "C:\Proj\Bg.SLDASM", 2)
+            Run(h, app, h.Chain("Blechteile - ExcludeFromCutList"))
+            Assert.Contains(h.Dialogs, Function(s) s.Contains("Nur für SLDPRT !!!"))
+            Assert.False(app.CommandInProgress)
         End Using
     End Sub
 
