@@ -65,8 +65,8 @@ Partial Public Class FormNest01
                 bolDocZeichOpen = False
                 If Not IsNothing(IswDrawing) Then bolDocZeichOpen = True
                 ' IsOpenedReadOnly is a member of IModelDoc2 rather than IDrawingDoc, so it is
-                ' called late-bound through CObj.
-                If Not CObj(IswDrawing).IsOpenedReadOnly And strKopieren_schreibgeschützt = "True" Then MessageBox.Show("Dokument ist nicht ReadOnly (Makroeinstellungen) !!!") : Me.Cursor = Cursors.Default : Exit Sub
+                ' called late-bound through CObj, and only on a drawing that did open.
+                If bolDocZeichOpen AndAlso Not CObj(IswDrawing).IsOpenedReadOnly And strKopieren_schreibgeschützt = "True" Then MessageBox.Show("Dokument ist nicht ReadOnly (Makroeinstellungen) !!!") : Me.Cursor = Cursors.Default : Exit Sub
             End If
 
             ' Opening the drawing makes it the active document, so the model is brought back to
@@ -182,9 +182,11 @@ Partial Public Class FormNest01
             selKomp3 = swSelMgr.GetSelectedObjectsComponent4(1, -1)
             If IsNothing(selKomp3) Then MessageBox.Show("Ausgewählte Objekt ist nicht zu kopieren!!!") : Me.Cursor = Cursors.Default : Exit Sub
             selKompDoc = selKomp3.GetModelDoc2
-            KompName = selKompDoc.GetTitle
-            ' This drops the last seven characters of the title, e.g. "Blech.SLDPRT" becomes
-            ' "Blech".
+            ' A suppressed or lightweight component has no model document.
+            If IsNothing(selKompDoc) Then MessageBox.Show("Ausgewählte Objekt ist nicht zu kopieren!!!") : Me.Cursor = Cursors.Default : Exit Sub
+            KompName = Mid(selKompDoc.GetPathName, InStrRev(selKompDoc.GetPathName, "\") + 1)
+            ' This drops the last seven characters of the file name, e.g. "Blech.SLDPRT" becomes
+            ' "Blech". The title is not used, as it lacks the extension where the system hides them.
             KompName = Strings.Left(KompName, Len(KompName) - 7)
             lstNestSw.Items.Add("selKomp.GetModelDoc2  " & selKompDoc.GetTitle)
             lstNestSw.Items.Add("selKomp.GetModelDoc2  " & selKompDoc.GetType)
@@ -233,7 +235,7 @@ Partial Public Class FormNest01
                 Exit Sub
             End If
             ActivatedDoc(lstNestSw)
-            Komp2DName = IswModel.GetTitle
+            Komp2DName = ActDocNameExt
             Komp2DName = Strings.Left(Komp2DName, Len(Komp2DName) - 7)
             If bolselCompModelStrDrwOpen = False Then
                 lstNestSw.Items.Add("Keine Zeichnung für    " & selCompModelName)
@@ -245,10 +247,10 @@ Partial Public Class FormNest01
             End If
             ActivatedDoc(lstNestSw)
             Dim SourceFolder As String = AktDocPfadName
-            ' The target is the top assembly's path with the component's extension text replaced
-            ' by SLDDRW, so the drawing takes the assembly's name. For example, C:\A\Top.SLDASM
-            ' with component extension SLDASM gives C:\A\Top.SLDDRW.
-            Dim tmpName As String = Replace(AktDocPfadName, selCompModelNameExt, "SLDDRW")
+            ' The target is the top assembly's path with its extension text replaced by SLDDRW,
+            ' so the drawing takes the assembly's name. For example, C:\A\Top.SLDASM gives
+            ' C:\A\Top.SLDDRW, whether the component is a part or an assembly.
+            Dim tmpName As String = Replace(AktDocPfadName, Strings.Right(AktDocPfadName, 6), "SLDDRW")
             swApp.ActivateDoc(selCompModelStrDrw)
             IswDrawing = swApp.ActiveDoc
             ' From here on IswModel refers to the drawing, not the model, and it stays that way

@@ -126,6 +126,7 @@ Namespace SolidWorks.Interop.sldworks
         Public App As ISldWorks
         Public DocType As Integer = 1
         Public PathName As String = ""
+        ' The title the host shows (an unsaved document's, or a file name without its extension); "" shows the file name.
         Public Title As String = ""
         Public ReadOnlyFlag As Boolean
         Public Template As String = ""
@@ -161,7 +162,7 @@ Namespace SolidWorks.Interop.sldworks
         End Function
 
         Public Function GetTitle() As String
-            If PathName <> "" Then Return IO.Path.GetFileName(PathName.Replace("\", "/"))
+            If PathName <> "" AndAlso Title = "" Then Return IO.Path.GetFileName(PathName.Replace("\", "/"))
             Return Title
         End Function
 

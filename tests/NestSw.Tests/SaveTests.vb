@@ -1,6 +1,6 @@
 Imports System.IO
 
-''' <summary>J34 Speichern Schliessen Öffnen, J35 DokumentPath, J40 SpeichernAlsNeu.</summary>
+''' <summary>J34 Speichern Schliessen Öffnen, J35 DokumentPath, J40 SpeichernAlsNeu, and BgKompSpeichern (no job).</summary>
 Public Class SaveTests
 
     ''' <summary>A stand-in host handed to the form, holding the active document Folder\Name.Ext and then a part "Welle".</summary>
@@ -104,6 +104,31 @@ Public Class SaveTests
             h.RunChain(chain)
             Assert.Equal(1, model.SaveCount)
             Assert.Contains("Keine Zeichnung für    " & model.PathName, Lines(h))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BgKompSpeichernSavesTheSelectedPartAndItsDrawingUnderTheAssemblyName()
+        Using h As New Harness()
+            Dim app As New SldWorks
+            h.Connect(app)
+            ' The part's title shows no extension, as where the system hides them.
+            Dim part = app.AddDocument(New DrawingDoc With {.DocType = 1, .PathName = h.Folder & "\Blech.SLDPRT", .Title = "Blech"})
+            Dim drw = app.AddDocument(New DrawingDoc With {.DocType = 3, .PathName = h.Folder & "\Blech.SLDDRW"})
+            Dim asm = app.AddDocument(New DrawingDoc With {.DocType = 2, .PathName = h.Folder & "\Top.SLDASM"})
+            File.WriteAllText(drw.PathName, "")
+            File.WriteAllText(asm.PathName, "Baugruppe")
+            ' Suppressed or lightweight: the component has no model document.
+            Dim komp As New Component2 With {.Doc = asm, .Name = "Blech-1"}
+            komp.SelectInDoc(False)
+            h.Call("BgKompSpeichern", "")
+            Assert.Contains(h.Dialogs, Function(s) s.Contains("Ausgewählte Objekt ist nicht zu kopieren!!!"))
+            Assert.Equal(0, part.SaveCount)
+            komp.ModelDoc = part
+            h.Call("BgKompSpeichern", "")
+            Assert.Equal(1, part.SaveCount)
+            Assert.Equal(h.Folder & "\Top.SLDDRW", drw.PathName)
+            Assert.Equal("Baugruppe", File.ReadAllText(asm.PathName))
         End Using
     End Sub
 
