@@ -128,6 +128,8 @@ Partial Public Class FormNest01
             ' With no display states, iCount is -1 and the arrays stay Nothing. Array.Sort then
             ' throws and the outer Catch reports it.
             iCount = swDConf.GetDisplayStatesCount - 1
+            ' Whether the new state of entry i was created: only then is its old state deleted.
+            Dim bErstellt(iCount) As Boolean
 
 
             For i = 0 To iCount
@@ -175,13 +177,14 @@ Partial Public Class FormNest01
                         'Temporär einfügen um zu checken.
                         bAnzeigestatusSort = swDConf.CreateDisplayState("A-" & strANZStatus(i))
                         If bAnzeigestatusSort Then lstNestSw.Items.Add("Anzeigestatus = " & "A-" & strANZStatus(i) & " erstellt") Else lstNestSw.Items.Add(" ***************** Anzeigestatus = " & "A-" & strANZStatus(i) & " ist nicht erstellt!!!!")
+                        bErstellt(i) = bAnzeigestatusSort
 
 
                     Next i
 
                     For i = 0 To iCount
                         'Hier werden die temporären Anzeigestarus ganz gelöscht.
-                        IswModel.GetActiveConfiguration.DeleteDisplayState(strANZStatus(i))
+                        If bErstellt(i) Then IswModel.GetActiveConfiguration.DeleteDisplayState(strANZStatus(i))
 
                         ' Restores the old names as the targets for the second pass.
                         strSortANZStatus(i) = strANZStatus(i)
@@ -189,8 +192,8 @@ Partial Public Class FormNest01
                     Next i
 
 
-                    ' The list now holds the "A-" copies. Sorting both again keeps copy i paired
-                    ' with original name i.
+                    ' The list now holds the "A-" copies, and the old states whose copy was not
+                    ' created, so the second pass takes copy i by its name, "A-" and old name i.
                     arrANZAnzeigestatus = swDConf.GetDisplayStates
                     iCount = swDConf.GetDisplayStatesCount - 1
 
@@ -211,21 +214,22 @@ Partial Public Class FormNest01
                     'Die Anzeigestatus werden in neuen Anzeigestatus umbenennen.
                     For i = 0 To iCount
 
-                        IswModel.GetActiveConfiguration.ApplyDisplayState(strANZStatus(i))
+                        IswModel.GetActiveConfiguration.ApplyDisplayState("A-" & strSortANZStatus(i))
                         bAnzeigestatusSort = IswModel.EditRebuild3
 
 
                         bAnzeigestatusSort = swDConf.CreateDisplayState(strSortANZStatus(i))
                         If bAnzeigestatusSort Then lstNestSw.Items.Add("Anzeigestatus = " & strSortANZStatus(i) & " erstellt") Else lstNestSw.Items.Add(" ***************** Anzeigestatus = " & strSortANZStatus(i) & " ist nicht erstellt!!!!")
+                        bErstellt(i) = bAnzeigestatusSort
 
                     Next i
 
 
                     For i = 0 To iCount
 
-                        ' Removes the "A-" copies. In this case the old states go whatever the
-                        ' delete option says.
-                        IswModel.GetActiveConfiguration.DeleteDisplayState(strANZStatus(i))
+                        ' Removes the "A-" copies that were made again under their old names. In
+                        ' this case the old states go whatever the delete option says.
+                        If bErstellt(i) Then IswModel.GetActiveConfiguration.DeleteDisplayState("A-" & strSortANZStatus(i))
                     Next i
 
                     If strAnzeigestatusEnd = "Neu erstes" Then IswModel.GetActiveConfiguration.ApplyDisplayState(strSortANZStatus(0))
@@ -317,9 +321,10 @@ Partial Public Class FormNest01
                     bAnzeigestatusSort = IswModel.EditRebuild3
 
                     ' A failed creation is logged with asterisks and the loop goes on. The later
-                    ' deletion does not check it.
+                    ' deletion then keeps that old state.
                     bAnzeigestatusSort = swDConf.CreateDisplayState(strSortANZStatus(i))
                     If bAnzeigestatusSort Then lstNestSw.Items.Add("Anzeigestatus = " & strSortANZStatus(i) & " erstellt") Else lstNestSw.Items.Add(" ***************** Anzeigestatus = " & strSortANZStatus(i) & " ist nicht erstellt!!!!")
+                    bErstellt(i) = bAnzeigestatusSort
 
 
                 Next i
@@ -332,15 +337,17 @@ Partial Public Class FormNest01
                 'Löschen der alten Anzeigestatus
                 If strAnzeigestatusDel = "True" Then
                     For i = 0 To iCount
-                        IswModel.GetActiveConfiguration.DeleteDisplayState(strANZStatus(i))
+                        If bErstellt(i) Then IswModel.GetActiveConfiguration.DeleteDisplayState(strANZStatus(i))
                     Next i
                 End If
             End If
 
             'Neu zeichen und den neuen Anzeigestatusmane neu zeichnen.
             bAnzeigestatusSort = IswModel.EditRebuild3
+            If swApp.CommandInProgress Then swApp.CommandInProgress = False
 
         Catch ex As Exception
+            If swApp.CommandInProgress Then swApp.CommandInProgress = False
 
             ' Any exception ends the run. States already created or deleted stay as they are.
             MessageBox.Show("Anzeigestatus sortieren " & vbCrLf & ex.Message)

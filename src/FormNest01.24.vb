@@ -133,10 +133,10 @@ Partial Public Class FormNest01
                         If AnzeigeStatusNamenArray(i) = strAnzeigestatus1 And bolStatusAktiv1 = False Then
                             bolStatus = swActiveConfiguration.DeleteDisplayState(AnzeigeStatusNamenArray(i))
                         End If
-                        If AnzeigeStatusNamenArray(i) = strAnzeigestatus2 And bolStatusAktiv1 = False Then
+                        If AnzeigeStatusNamenArray(i) = strAnzeigestatus2 And bolStatusAktiv2 = False Then
                             bolStatus = swActiveConfiguration.DeleteDisplayState(AnzeigeStatusNamenArray(i))
                         End If
-                        If AnzeigeStatusNamenArray(i) = strAnzeigestatus3 And bolStatusAktiv1 = False Then
+                        If AnzeigeStatusNamenArray(i) = strAnzeigestatus3 And bolStatusAktiv3 = False Then
                             bolStatus = swActiveConfiguration.DeleteDisplayState(AnzeigeStatusNamenArray(i))
                         End If
                     Next i
@@ -191,6 +191,8 @@ Partial Public Class FormNest01
                         strSelByIDStr(intSelByIDStr) = swChildComp.GetSelectByIDString
 
                         swModel = swChildComp.IGetModelDoc
+                        ' A lightweight component has no model document: it is shown in every state.
+                        If IsNothing(swModel) Then Continue For
 
                         Dim bolIsKompFastener As Boolean = False
                         ' When the option is on, the configuration-independent custom property

@@ -103,6 +103,15 @@ Public Class HoleAndDisplayStateTests
             Assert.Equal("Alpha", c.ActiveDisplayState)
             Assert.False(part.IsVisibleIn("Alpha"))
             Assert.True(part.IsVisibleIn("Zeta"))
+            Assert.False(d.App.CommandInProgress)
+
+            ' "A-Mitte" is the name of Mitte's temporary copy, which then cannot be made: every state keeps its look.
+            part.SetVisible("Mitte", False)
+            c.DisplayStates.Add("A-Mitte")
+            h.Connect(CType(d.App, SldWorks))
+            h.RunChain(h.Chain("Anzeigestatus sortieren"))
+            Assert.Equal({"A-Mitte", "Alpha", "Mitte", "Zeta"}, c.DisplayStates.OrderBy(Function(s) s, StringComparer.Ordinal))
+            Assert.Equal({True, False, False, True}, {"A-Mitte", "Alpha", "Mitte", "Zeta"}.Select(Function(s) part.IsVisibleIn(s)))
         End Using
     End Sub
 
@@ -125,6 +134,14 @@ Public Class HoleAndDisplayStateTests
 
             Assert.Equal({"Standard_1_Alpha_", "Standard_2_Zeta_"}, d.ActiveConfigurationItem.DisplayStates)
             Assert.Equal("Standard_2_Zeta_", d.ActiveConfigurationItem.ActiveDisplayState)
+
+            ' Names that come out as they were: no state can be made, so none is deleted.
+            For Each o In {"Prefix", "Separator", "Anfang Index"}
+                h.SetOption(chain, o, "Kein")
+            Next
+            h.Connect(CType(d.App, SldWorks))
+            h.RunChain(chain)
+            Assert.Equal({"Standard_1_Alpha_", "Standard_2_Zeta_"}, d.ActiveConfigurationItem.DisplayStates)
         End Using
     End Sub
 
@@ -156,6 +173,8 @@ Public Class HoleAndDisplayStateTests
             Dim unter = Comp(d, "Unter-1", DocType:=2)
             Dim aus = Comp(d, "Aus-1", Toolbox:=1)
             aus.IsSuppressedFlag = True
+            ' Loaded lightweight: no model document.
+            Dim leicht = d.ActiveConfigurationItem.RootComponent.AddChild(New Component2 With {.Name = "Leicht-1"})
             Dim c = d.ActiveConfigurationItem
 
             For Each run In {({"Anzeigestatus - Normal", "normal"}), ({"Anzeigestatus - ohne Normteile Muster", "ohne normteile muster"}), ({"Anzeigestatus - ohne Normteile", "ohne normteile"})}
@@ -170,6 +189,7 @@ Public Class HoleAndDisplayStateTests
                 Assert.Equal("110", Shown(scheibe))
                 Assert.Equal("111", Shown(unter))
                 Assert.Equal("111", Shown(aus))
+                Assert.Equal("111", Shown(leicht))
                 Assert.Equal("ohne normteile", unter.ReferencedDisplayState2)
             Next
         End Using
