@@ -165,6 +165,9 @@ Public Class CoreTests
             Assert.Equal({"UseDoc", "Primary", "Dual", "PrimaryTol", "DualTol"}, read("Enum"))
             Assert.Equal({"False", "2", "4", "3", "6"}, read("EnumWert"))
             Assert.Equal(Enumerable.Repeat(" .", 5), read("EnumBool"))
+            ' A lookup by the first filter alone, and the parameters of a command with two.
+            Assert.Equal("Blatt", CStr(h.Call("WertStrAuslesenx3", "tblMakroKette", "MakroKetteName", chain, "-x-", "", "-x-", "", "Bereich")))
+            Assert.Equal({"Eigenschaften -x-÷-x-÷ .", "Eigenschaften Blechdicke÷-x-÷ ."}, CType(h.Call("FunArrEnumWert", "Modelldokumentart", 0, "ArrEnum"), String()))
         End Using
     End Sub
 
