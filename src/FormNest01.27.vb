@@ -18,8 +18,8 @@ Partial Public Class FormNest01
             myConnection.Close()
             Return WertStrAuslesenId
         End If
+        Dim sqlReader As SQLiteDataReader
         Try
-            Dim sqlReader As SQLiteDataReader
             sqlReader = myCommand.ExecuteReader()
             ' If several rows match, the last one read wins. No match leaves "-x-".
             While sqlReader.Read()
@@ -31,6 +31,7 @@ Partial Public Class FormNest01
                myConnection.State = ConnectionState.Open Then myConnection.Close()
 
         Catch ex As Exception
+            If sqlReader IsNot Nothing Then sqlReader.Close()
             myConnection.Close()
             MessageBox.Show(" WertStrAuslesenId", ex.Message)
         End Try
@@ -50,8 +51,8 @@ Partial Public Class FormNest01
         ' Rows come in ascending ID order and the loop keeps the last one, so the result is the
         ' highest ID. An empty table gives 0.
         myCommand.CommandText = "Select * FROM " & Tabele & " ORDER By ID;"
+        Dim sqlReader As SQLiteDataReader
         Try
-            Dim sqlReader As SQLiteDataReader
             sqlReader = myCommand.ExecuteReader()
             While sqlReader.Read()
                 WertIdMax = sqlReader("ID")
@@ -62,6 +63,7 @@ Partial Public Class FormNest01
                myConnection.State = ConnectionState.Open Then myConnection.Close()
 
         Catch ex As Exception
+            If sqlReader IsNot Nothing Then sqlReader.Close()
             myConnection.Close()
             MessageBox.Show("WertIdMax", ex.Message)
         End Try
@@ -84,8 +86,8 @@ Partial Public Class FormNest01
         ' @FilterB is added even when the single-filter statement is used.
         myCommand.Parameters.AddWithValue("@FilterA", FieldFilterA)
         myCommand.Parameters.AddWithValue("@FilterB", FieldFilterB)
+        Dim sqlReader As SQLiteDataReader = Nothing
         Try
-            Dim sqlReader As SQLiteDataReader = Nothing
             sqlReader = myCommand.ExecuteReader()
             While sqlReader.Read()
                 WertStrAuslesen = sqlReader(LesenIn)
@@ -96,6 +98,7 @@ Partial Public Class FormNest01
                myConnection.State = ConnectionState.Open Then myConnection.Close()
 
         Catch ex As Exception
+            If sqlReader IsNot Nothing Then sqlReader.Close()
             myConnection.Close()
             ' MessageBox.Show takes the text first and the caption second, so ex.Message appears
             ' in the title bar here and in the similar calls.
@@ -146,8 +149,8 @@ Partial Public Class FormNest01
         End If
         myCommand.Parameters.AddWithValue("@FilterA", FieldFilterA)
         myCommand.Parameters.AddWithValue("@FilterB", FieldFilterB)
+        Dim sqlReader As SQLiteDataReader
         Try
-            Dim sqlReader As SQLiteDataReader
             sqlReader = myCommand.ExecuteReader()
             While sqlReader.Read()
                 WertLongAuslesen = sqlReader(LesenIn)
@@ -158,6 +161,7 @@ Partial Public Class FormNest01
                myConnection.State = ConnectionState.Open Then myConnection.Close()
 
         Catch ex As Exception
+            If sqlReader IsNot Nothing Then sqlReader.Close()
             myConnection.Close()
             MessageBox.Show("", ex.Message)
         End Try
@@ -183,8 +187,8 @@ Partial Public Class FormNest01
         myCommand.Parameters.AddWithValue("@FilterB", FieldFilterB)
         myCommand.Parameters.AddWithValue("@FilterC", FieldFilterC)
 
+        Dim sqlReader As SQLiteDataReader
         Try
-            Dim sqlReader As SQLiteDataReader
             sqlReader = myCommand.ExecuteReader()
             While sqlReader.Read()
                 WertStrAuslesenx3 = sqlReader(LesenIn)
@@ -195,6 +199,7 @@ Partial Public Class FormNest01
                myConnection.State = ConnectionState.Open Then myConnection.Close()
 
         Catch ex As Exception
+            If sqlReader IsNot Nothing Then sqlReader.Close()
             myConnection.Close()
             MessageBox.Show(" WertStrAuslesenx3", ex.Message)
         End Try
@@ -459,6 +464,7 @@ Partial Public Class FormNest01
 
             ArrayFillAlles = Txt
         Catch ex As Exception
+            If sqlReader IsNot Nothing Then sqlReader.Close()
             myConnection.Close()
             MessageBox.Show("ArrayFillAlles: " & ex.Message)
         End Try

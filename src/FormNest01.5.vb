@@ -13,6 +13,8 @@ Partial Public Class FormNest01
         Me.Cursor = Cursors.WaitCursor
 
         Dim cmd As SQLiteCommand
+        Dim r As SQLiteDataReader
+        Dim r1 As SQLiteDataReader
         Dim conn As SQLiteConnection = New SQLiteConnection(ConnString)
         Dim flpMakroWight As Long
         Dim flpHeight As Long
@@ -30,7 +32,7 @@ Partial Public Class FormNest01
         ' Old groups and their tooltips are removed before rebuilding. Otherwise repeated calls
         ' would stack groups and the tooltip would keep entries for buttons no longer shown. The
         ' removed controls are disposed, except the status list, which stays in use until the
-        ' new one below replaces it.
+        ' new one below replaces and disposes it.
         Dim alt As Control() = flpNestSw.Controls.Cast(Of Control).ToArray()
         flpNestSw.Controls.Clear()
         For Each c As Control In alt
@@ -104,7 +106,7 @@ Partial Public Class FormNest01
                     cmd = conn.CreateCommand
                     cmd.CommandText = sqlQuery
 
-                    Dim r As SQLiteDataReader = cmd.ExecuteReader()
+                    r = cmd.ExecuteReader()
                     index = -1
 
                     Do While r.Read()
@@ -427,7 +429,7 @@ Partial Public Class FormNest01
                     cmd = conn.CreateCommand
                     cmd.CommandText = sqlQuery
 
-                    Dim r1 As SQLiteDataReader = cmd.ExecuteReader()
+                    r1 = cmd.ExecuteReader()
                     index = -1
 
                     Do While r1.Read()
@@ -475,7 +477,7 @@ Partial Public Class FormNest01
                     cmd = conn.CreateCommand
                     cmd.CommandText = sqlQuery
 
-                    Dim r1 As SQLiteDataReader = cmd.ExecuteReader()
+                    r1 = cmd.ExecuteReader()
                     index = -1
 
                     Do While r1.Read()
@@ -523,7 +525,7 @@ Partial Public Class FormNest01
                     cmd.CommandText = sqlQuery
 
                     index = -1
-                    Dim r1 As SQLiteDataReader = cmd.ExecuteReader()
+                    r1 = cmd.ExecuteReader()
 
                     Do While r1.Read()
                         index = index + 1
@@ -563,10 +565,11 @@ Partial Public Class FormNest01
             End Select
 
             ' lstNestSw is pointed at a new list box on every call; the previous one was removed
-            ' by the Clear above.
+            ' by the Clear above and is disposed here.
             lstMakroKette = New ListBox()
             flpNestSw.Controls.Add(lstMakroKette)
             lstMakroKette.Name = "lstNestSw"
+            If lstNestSw IsNot Nothing Then lstNestSw.Dispose()
             lstNestSw = lstMakroKette
             lstMakroKette.Width = flpNestSw.Width - 32
 
@@ -576,6 +579,8 @@ Partial Public Class FormNest01
             lstMakroKette.Height = lstHeight
             Me.Cursor = Cursors.Default
         Catch ex As Exception
+            If r IsNot Nothing Then r.Close()
+            If r1 IsNot Nothing Then r1.Close()
             conn.Close()
             Me.Cursor = Cursors.Default
             MessageBox.Show("MakroKetteEin: " & ex.Message)
