@@ -9,7 +9,7 @@ Partial Public Class FormNest01
     ''' <summary>
     ''' Returns one of three lists for the command named in ComName. Every row is text joined with
     ''' "÷". ArrHelp holds the parameters as "name÷default÷third field". ArrSplit holds the choices
-    ''' as "parameter position÷value÷label". ArrEnum02 holds three Yes/No flags. strArrName picks
+    ''' as "parameter position÷value÷label". ArrTyp holds three Yes/No flags. strArrName picks
     ''' the list: "ArrEnum" gives the parameters, "ArrEnumWert" gives the choices whose first field
     ''' equals intEnum, and "ArrTyp" gives the flags. The result is Nothing for an unknown ComName,
     ''' for any other strArrName, or after a caught error.
@@ -28,7 +28,7 @@ Partial Public Class FormNest01
             Dim ArrHelp(0) As String
             Dim ArrSplit(0) As String
 
-            Dim ArrEnum02() As String
+            Dim ArrTyp() As String
             Dim i As Integer
             Dim Intx As Integer
 
@@ -39,7 +39,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swInputDimValOnCreate Bemasung Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"Yes", "Yes", "No"}
+                    ArrTyp = {"Yes", "Yes", "No"}
 
                     ' Variablen mit Inhalten füllen
                     ' Old Add List
@@ -56,7 +56,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swInputDimValOnCreate Bemasung Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"Yes", "Yes", "No"}
+                    ArrTyp = {"Yes", "Yes", "No"}
 
                     ' Variablen mit Inhalten füllen
                     ' Old Add List
@@ -152,7 +152,6 @@ Partial Public Class FormNest01
                     ' Otherwise rows overlap or run past the array.
                     For i = 0 To 70
                         Intx = 18 * i
-                        Intx += 0
                         ' "0~0" is the value paired with "not change" labels throughout this
                         ' function. It is the first choice offered for every hole.
                         ArrSplit(Intx) = CStr(i) + "÷" + "0~0" + "÷" + " Farbe nicht Ändern"
@@ -200,7 +199,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swInputDimValOnCreate Bemasung Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"No", "No", "Yes"}
+                    ArrTyp = {"No", "No", "Yes"}
 
                     ' Variablen mit Inhalten füllen
                     ' Old Add List
@@ -248,7 +247,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swInputDimValOnCreate Bemasung Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"No", "No", "Yes"}
+                    ArrTyp = {"No", "No", "Yes"}
 
                     ' Variablen mit Inhalten füllen
                     ' Old Add List
@@ -277,7 +276,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swInputDimValOnCreate Bemasung Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"No", "No", "Yes"}
+                    ArrTyp = {"No", "No", "Yes"}
 
                     ' Variablen mit Inhalten füllen
                     ' Old Add List
@@ -387,7 +386,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swDimensionText Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"No", "No", "Yes"}
+                    ArrTyp = {"No", "No", "Yes"}
 
                     ' Variablen mit Inhalten füllen
                     ' Old Add List
@@ -446,7 +445,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swDimensionArrowSide Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"No", "No", "Yes"}
+                    ArrTyp = {"No", "No", "Yes"}
 
                     ' Variablen mit Inhalten füllen
                     ' Old Add List
@@ -490,7 +489,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swDimensionTextCentered Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"No", "No", "Yes"}
+                    ArrTyp = {"No", "No", "Yes"}
 
                     ' Variablen mit Inhalten füllen
                     ' Old Add List
@@ -506,7 +505,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swDimensionDoc, swDimensionArrowType, swDimensionArrowSide Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"No", "No", "Yes"}
+                    ArrTyp = {"No", "No", "Yes"}
 
                     ' Variablen mit Inhalten füllen
                     ' Old Add List
@@ -551,7 +550,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swDimensionDoc, swDimensionArrowType, swDimensionArrowSide Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"No", "No", "Yes"}
+                    ArrTyp = {"No", "No", "Yes"}
 
                     ' Variablen mit Inhalten füllen
                     ' Old Add List
@@ -615,7 +614,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swSaveAsCopyAndOpen, swSaveAsCurrentVersion, swSaveAsOptions_SilentMode Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"Yes", "Yes", "No"}
+                    ArrTyp = {"Yes", "Yes", "No"}
 
                     ' Variablen mit Inhalten füllen
                     ' Old Add List
@@ -639,7 +638,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swSaveAsCopyAndOpen, swSaveAsCurrentVersion, swSaveAsOptions_SilentMode Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"Yes", "Yes", "No"}
+                    ArrTyp = {"Yes", "Yes", "No"}
 
                     ' Variablen mit Inhalten füllen
                     ' Old Add List
@@ -680,7 +679,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swSaveAsCopyAndOpen, swSaveAsCurrentVersion, swSaveAsOptions_SilentMode Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"Yes", "Yes", "No"}
+                    ArrTyp = {"Yes", "Yes", "No"}
 
                     ' Variablen mit Inhalten füllen
                     ' Old Add List
@@ -730,7 +729,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swDrawingProperties Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"No", "No", "Yes"}
+                    ArrTyp = {"No", "No", "Yes"}
 
                     ' Variablen mit Inhalten füllen
                     ReDim Preserve ArrHelp(0)
@@ -743,7 +742,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swDrawingProperties Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"Yes", "No", "No"}
+                    ArrTyp = {"Yes", "No", "No"}
 
                     ' Variablen mit Inhalten füllen
                     ReDim Preserve ArrHelp(0)
@@ -758,7 +757,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swSheetProps Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"No", "No", "Yes"}
+                    ArrTyp = {"No", "No", "Yes"}
 
                     ' Variablen mit Inhalten füllen
                     ReDim Preserve ArrHelp(5)
@@ -819,7 +818,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swShowHide Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"Yes", "Yes", "Yes"}
+                    ArrTyp = {"Yes", "Yes", "Yes"}
 
                     ' Variablen mit Inhalten füllen
                     ReDim Preserve ArrHelp(26)
@@ -872,7 +871,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swShowHide Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"Yes", "Yes", "Yes"}
+                    ArrTyp = {"Yes", "Yes", "Yes"}
 
                     ' Variablen mit Inhalten füllen
                     ReDim Preserve ArrHelp(0)
@@ -886,7 +885,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swLink_EigenschaftenAktualisieren Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"Yes", "Yes", "Yes"}
+                    ArrTyp = {"Yes", "Yes", "Yes"}
 
                     ' Variablen mit Inhalten füllen
                     ReDim Preserve ArrHelp(15)
@@ -972,7 +971,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swLink_EigenschaftenAktualisieren Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"Yes", "Yes", "Yes"}
+                    ArrTyp = {"Yes", "Yes", "Yes"}
 
                     ' Variablen mit Inhalten füllen
                     ReDim Preserve ArrHelp(8)
@@ -1015,7 +1014,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swSetUserPreferenceInteger Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"Yes", "Yes", "Yes"}
+                    ArrTyp = {"Yes", "Yes", "Yes"}
 
                     ' Variablen mit Inhalten füllen
                     ReDim Preserve ArrHelp(0)
@@ -1029,7 +1028,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swLaden Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"No", "Yes", "No"}
+                    ArrTyp = {"No", "Yes", "No"}
 
                     ' Variablen mit Inhalten füllen
                     ReDim Preserve ArrHelp(0)
@@ -1044,7 +1043,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swThreadFiles Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"Yes", "No", "No"}
+                    ArrTyp = {"Yes", "No", "No"}
 
                     ' Variablen mit Inhalten füllen
                     ReDim Preserve ArrHelp(1)
@@ -1062,7 +1061,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swDocumentVisible Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"Yes", "Yes", "No"}
+                    ArrTyp = {"Yes", "Yes", "No"}
 
                     ' Variablen mit Inhalten füllen
                     ReDim Preserve ArrHelp(1)
@@ -1077,7 +1076,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swBOMSetAsTemplate Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"No", "No", "Yes"}
+                    ArrTyp = {"No", "No", "Yes"}
 
                     ' Variablen mit Inhalten füllen
                     ReDim Preserve ArrHelp(0)
@@ -1090,7 +1089,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' Stückliste Einfügen Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"No", "No", "Yes"}
+                    ArrTyp = {"No", "No", "Yes"}
 
                     ' Variablen mit Inhalten füllen
                     ReDim Preserve ArrHelp(16)
@@ -1193,7 +1192,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swLink_SpeichernSchliessenOeffnen Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"Yes", "Yes", "Yes"}
+                    ArrTyp = {"Yes", "Yes", "Yes"}
 
                     ' Variablen mit Inhalten füllen
                     ReDim Preserve ArrHelp(2)
@@ -1213,7 +1212,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' DeleteFastener Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"Yes", "Yes", "No"}
+                    ArrTyp = {"Yes", "Yes", "No"}
 
                     ' Variablen mit Inhalten füllen
                     ReDim Preserve ArrHelp(7)
@@ -1264,7 +1263,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' swDocumentOpen(FullPathName, aufzählung
                     '
-                    ArrEnum02 = {"Yes", "Yes", "Yes"}
+                    ArrTyp = {"Yes", "Yes", "Yes"}
 
                     ' Variablen mit Inhalten füllen
                     ReDim Preserve ArrHelp(1)
@@ -1281,7 +1280,7 @@ Partial Public Class FormNest01
                     '################################################################################################################
                     ' BlechCutListProps Eigenschaften Einfügung aktivieren 
                     '
-                    ArrEnum02 = {"Yes", "No", "No"}
+                    ArrTyp = {"Yes", "No", "No"}
 
                     ' Variablen mit Inhalten füllen
                     ReDim Preserve ArrHelp(6)
@@ -1323,17 +1322,17 @@ Partial Public Class FormNest01
             ' The parameter list is rebuilt from ArrHelp. Only the first three fields of each row
             ' are kept. A row with fewer than three fields raises an index error, which ends in
             ' the Catch.
-            Dim ArrSplit01() As String
-            Dim ArrSplit02() As String
-            ArrSplit02 = Nothing
-            ' j starts at -1 and rises with i, so ArrSplit02 grows by one slot per row and ends
+            Dim ArrFelder() As String
+            Dim ArrEnum() As String
+            ArrEnum = Nothing
+            ' j starts at -1 and rises with i, so ArrEnum grows by one slot per row and ends
             ' with as many rows as ArrHelp.
             Dim j As Integer = -1
             For i = 0 To ArrHelp.GetUpperBound(0)
-                ArrSplit01 = Split(ArrHelp(i), "÷")
+                ArrFelder = Split(ArrHelp(i), "÷")
                 j += 1
-                ReDim Preserve ArrSplit02(j)
-                ArrSplit02(j) = ArrSplit01(0) + "÷" + ArrSplit01(1) + "÷" + ArrSplit01(2)
+                ReDim Preserve ArrEnum(j)
+                ArrEnum(j) = ArrFelder(0) + "÷" + ArrFelder(1) + "÷" + ArrFelder(2)
             Next i
 
             ' Both lists are built before strArrName is looked at. A bad row in either list makes
@@ -1342,28 +1341,28 @@ Partial Public Class FormNest01
             Dim ArrSplitEnumWert() As String
             j = -1
             For i = 0 To ArrSplit.GetUpperBound(0)
-                ArrSplit01 = Split(ArrSplit(i), "÷")
+                ArrFelder = Split(ArrSplit(i), "÷")
                 ' The first field is converted with CDbl, so "12" matches intEnum 12. A
                 ' non-numeric first field raises an error that ends in the Catch.
-                If intEnum = CDbl(ArrSplit01(0)) Then
+                If intEnum = CDbl(ArrFelder(0)) Then
                     j += 1
                     ReDim Preserve ArrSplitEnumWert(j)
                     ' The position is dropped and only "value÷label" is returned. Any fourth field
                     ' is lost. If no row carries intEnum, ArrSplitEnumWert stays Nothing and that
                     ' is what is returned.
-                    ArrSplitEnumWert(j) = ArrSplit01(1) + "÷" + ArrSplit01(2)
+                    ArrSplitEnumWert(j) = ArrFelder(1) + "÷" + ArrFelder(2)
                 End If
             Next i
 
             ' The names are compared exactly. Any other strArrName leaves the result as Nothing.
             If strArrName = "ArrEnum" Then
-                FunArrEnumWert = ArrSplit02
+                FunArrEnumWert = ArrEnum
             ElseIf strArrName = "ArrEnumWert" Then
                 FunArrEnumWert = ArrSplitEnumWert
             ElseIf strArrName = "ArrTyp" Then
                 ' The three Yes/No flags are returned as they stand. Nothing in this function
                 ' reads them.
-                FunArrEnumWert = ArrEnum02
+                FunArrEnumWert = ArrTyp
             End If
 
         Catch ex As Exception
