@@ -313,16 +313,15 @@ Partial Public Class FormNest01
         '=== schema for each field name and field typ ====
         Dim tables As DataTableCollection = Nothing
         Dim CreateDefaultSQL As String
-        Dim dtSchema As New DataTable
-        Dim CreateDefaultSQL1 As String
-        Dim CreateDefaultSQL2 As String
+        Dim CreateDefaultSQLColumns As String
+        Dim CreateDefaultSQLValues As String
         Dim ValueList As New List(Of String)
         Dim sqlConnectionSchema As SQLiteConnection = Nothing
         Dim myConnection As SQLiteConnection = Nothing
         Try
             CreateDefaultSQL = "INSERT INTO " & TableName
-            CreateDefaultSQL1 = " ("
-            CreateDefaultSQL2 = " VALUES( "
+            CreateDefaultSQLColumns = " ("
+            CreateDefaultSQLValues = " VALUES( "
             sqlConnectionSchema = New SQLiteConnection(ConnStr)
             sqlConnectionSchema.Open()
             sqlCommand = sqlConnectionSchema.CreateCommand
@@ -337,18 +336,18 @@ Partial Public Class FormNest01
             ' order, so strValueArray(0) goes into the second column. Example: columns ID, A, B, C
             ' with values {"a","b"} give INSERT INTO T (A,B,C) VALUES(@p1,@p2,@p3) bound to "a",
             ' "b", "-x-".
-            For Each myrow In tables(0).Columns    ' werden 2 Werte über die SQLTabelle ausgelesen
+            For Each myColumn In tables(0).Columns    ' werden 2 Werte über die SQLTabelle ausgelesen
                 Select Case FieldCount
                     Case 0
                     ' Once the table has a second column, the array needs at least one element.
                     ' Otherwise this index read throws and the method ends in the catch block.
                     Case 1
-                        CreateDefaultSQL1 = CreateDefaultSQL1 & myrow.ColumnName
-                        CreateDefaultSQL2 = CreateDefaultSQL2 & "@p" & FieldCount
+                        CreateDefaultSQLColumns = CreateDefaultSQLColumns & myColumn.ColumnName
+                        CreateDefaultSQLValues = CreateDefaultSQLValues & "@p" & FieldCount
                         ValueList.Add(strValueArray(FieldCount - 1))
                     Case Else
-                        CreateDefaultSQL1 = CreateDefaultSQL1 & "," & myrow.ColumnName
-                        CreateDefaultSQL2 = CreateDefaultSQL2 & ",@p" & FieldCount
+                        CreateDefaultSQLColumns = CreateDefaultSQLColumns & "," & myColumn.ColumnName
+                        CreateDefaultSQLValues = CreateDefaultSQLValues & ",@p" & FieldCount
                         ' Columns beyond the end of the array get "-x-". Array entries beyond the
                         ' last column are never read.
                         If FieldCount > FieldCountArray + 1 Then
@@ -364,10 +363,10 @@ Partial Public Class FormNest01
             If sqlConnectionSchema IsNot Nothing AndAlso
                sqlConnectionSchema.State = ConnectionState.Open Then sqlConnectionSchema.Close()
 
-            CreateDefaultSQL1 = CreateDefaultSQL1 & ")"
-            CreateDefaultSQL2 = CreateDefaultSQL2 & ")"
+            CreateDefaultSQLColumns = CreateDefaultSQLColumns & ")"
+            CreateDefaultSQLValues = CreateDefaultSQLValues & ")"
 
-            CreateDefaultSQL = CreateDefaultSQL & CreateDefaultSQL1 & CreateDefaultSQL2
+            CreateDefaultSQL = CreateDefaultSQL & CreateDefaultSQLColumns & CreateDefaultSQLValues
 
             myConnection = New SQLiteConnection(ConnStr)
 
@@ -476,8 +475,8 @@ Partial Public Class FormNest01
             Dim SchalterId As String = sender.name
             ' The text box is looked up inside FlpMakroKette by the double-clicked control's own
             ' name. If none exists, the index throws and the catch shows a message.
-            Dim ctrNestbreite As FlowLayoutPanel = flpNestSw.Controls.Find("FlpMakroKette", True)(0)
-            Dim txtFeld As TextBox = ctrNestbreite.Controls.Find(SchalterId, True)(0)
+            Dim FlpMakroKette As FlowLayoutPanel = flpNestSw.Controls.Find("FlpMakroKette", True)(0)
+            Dim txtFeld As TextBox = FlpMakroKette.Controls.Find(SchalterId, True)(0)
             ' Any text other than Yes or No is reset to No.
             Select Case txtFeld.Text
                 Case "Yes"
@@ -494,8 +493,8 @@ Partial Public Class FormNest01
     Private Sub SelectedBlatDokumentDblClick(sender As Object, e As EventArgs)
         Try
             Dim SchalterId As String = sender.name
-            Dim ctrNestbreite As FlowLayoutPanel = flpNestSw.Controls.Find("FlpMakroKette", True)(0)
-            Dim txtFeld As TextBox = ctrNestbreite.Controls.Find(SchalterId, True)(0)
+            Dim FlpMakroKette As FlowLayoutPanel = flpNestSw.Controls.Find("FlpMakroKette", True)(0)
+            Dim txtFeld As TextBox = FlpMakroKette.Controls.Find(SchalterId, True)(0)
 
             ' The cycle order is Selected, Ansicht, Blatt, Dokument, then back to Selected.
             ' Unknown text starts over at Selected, so "Blatt" becomes "Dokument" and an empty box
@@ -519,8 +518,8 @@ Partial Public Class FormNest01
     Private Sub TrueFalseDblClick(sender As Object, e As EventArgs)
         Try
             Dim SchalterId As String = sender.name
-            Dim ctrNestbreite As FlowLayoutPanel = flpNestSw.Controls.Find("FlpMakroKette", True)(0)
-            Dim txtFeld As TextBox = ctrNestbreite.Controls.Find(SchalterId, True)(0)
+            Dim FlpMakroKette As FlowLayoutPanel = flpNestSw.Controls.Find("FlpMakroKette", True)(0)
+            Dim txtFeld As TextBox = FlpMakroKette.Controls.Find(SchalterId, True)(0)
 
             ' Any text other than True or False is reset to False.
             Select Case txtFeld.Text
