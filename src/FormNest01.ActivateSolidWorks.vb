@@ -230,11 +230,11 @@ Partial Public Class FormNest01
                 Case "TsmMakrosAuto"
                     ' ActDocTyp is whatever the last ActivatedDoc call stored. The AccessibleName
                     ' check skips loading a chain that is already shown.
-                    If ActDocTyp = 1 And flpNestSw.AccessibleName <> "SldPrt" Then MakroKetteEin("TsmSldPrt")
+                    If ActDocTyp = swDocumentTypes_e.swDocPART And flpNestSw.AccessibleName <> "SldPrt" Then MakroKetteEin("TsmSldPrt")
 
-                    If ActDocTyp = 2 And flpNestSw.AccessibleName <> "SldAsm" Then MakroKetteEin("TsmSldAsm")
+                    If ActDocTyp = swDocumentTypes_e.swDocASSEMBLY And flpNestSw.AccessibleName <> "SldAsm" Then MakroKetteEin("TsmSldAsm")
 
-                    If ActDocTyp = 3 And flpNestSw.AccessibleName <> "SldDrw" Then MakroKetteEin("TsmSldDrw")
+                    If ActDocTyp = swDocumentTypes_e.swDocDRAWING And flpNestSw.AccessibleName <> "SldDrw" Then MakroKetteEin("TsmSldDrw")
 
 
                 Case Else

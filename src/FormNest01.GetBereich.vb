@@ -167,7 +167,7 @@ Partial Public Class FormNest01
         ActivatedDoc(lstNestSw)
         ' Document type 3 (SLDDRW) is turned away, because the feature walk below looks for
         ' sheet metal features of a part.
-        If ActDocTyp = 3 Then MessageBox.Show("Nicht für SLDDRW !!!") : Exit Sub
+        If ActDocTyp = swDocumentTypes_e.swDocDRAWING Then MessageBox.Show("Nicht für SLDDRW !!!") : Exit Sub
 
         Dim swRootCompFeat As IFeature
         Dim swRootCompFeatSub As IFeature
@@ -233,7 +233,7 @@ Partial Public Class FormNest01
 
         Select Case ActDocTyp
 
-            Case 1 To 2
+            Case swDocumentTypes_e.swDocPART To swDocumentTypes_e.swDocASSEMBLY
                 arrConfigNames = IswModel.GetConfigurationNames
                 ' swConfig ends as the number of configurations, which is also the upper bound
                 ' once one empty name is appended. With two configurations it is 2, and the
@@ -241,7 +241,7 @@ Partial Public Class FormNest01
                 swConfig = arrConfigNames.GetUpperBound(0) + 1
                 ReDim Preserve arrConfigNames(swConfig)
                 arrConfigNames(swConfig) = ""
-            Case 3
+            Case swDocumentTypes_e.swDocDRAWING
                 ReDim Preserve arrConfigNames(0)
                 arrConfigNames(0) = ""
             Case Else

@@ -117,7 +117,7 @@ Partial Public Class FormNest01
                 ' assembly, 1 a part. It is not assigned in this method. Each type has its own
                 ' list of accepted command names, and a name that is not listed for the open type
                 ' is skipped silently.
-                If ActDocTyp = 3 Then
+                If ActDocTyp = swDocumentTypes_e.swDocDRAWING Then
                     ' Option Strict Off lets the model be assigned to the drawing interface. This
                     ' only happens in the drawing branch.
                     IswDrawing = IswModel
@@ -259,7 +259,7 @@ Partial Public Class FormNest01
                     Next
                 End If
 
-                If ActDocTyp = 2 Then
+                If ActDocTyp = swDocumentTypes_e.swDocASSEMBLY Then
                     For i = 0 To strCommandName.GetUpperBound(0)
                         strMacComm = strMacCom(i)
                         ArrEnumName = ArrayFillAlles(ConnString, "tblMakroKetteCommandEnum", "Enum", "MaccComm", strMacComm, "-x-", "-x-", "ID")
@@ -285,7 +285,7 @@ Partial Public Class FormNest01
                     Next
                 End If
 
-                If ActDocTyp = 1 Then
+                If ActDocTyp = swDocumentTypes_e.swDocPART Then
                     For i = 0 To strCommandName.GetUpperBound(0)
                         strMacComm = strMacCom(i)
                         ArrEnumName = ArrayFillAlles(ConnString, "tblMakroKetteCommandEnum", "Enum", "MaccComm", strMacComm, "-x-", "-x-", "ID")

@@ -403,9 +403,9 @@ Partial Public Class FormNest01
                 ' TsmMakro menu loaded above.
                 Select Case setTing.MakroAuto
                     Case "True"
-                        If ActDocTyp = 1 Then MakroKetteEin("TsmSldPrt")
-                        If ActDocTyp = 2 Then MakroKetteEin("TsmSldAsm")
-                        If ActDocTyp = 3 Then MakroKetteEin("TsmSldDrw")
+                        If ActDocTyp = swDocumentTypes_e.swDocPART Then MakroKetteEin("TsmSldPrt")
+                        If ActDocTyp = swDocumentTypes_e.swDocASSEMBLY Then MakroKetteEin("TsmSldAsm")
+                        If ActDocTyp = swDocumentTypes_e.swDocDRAWING Then MakroKetteEin("TsmSldDrw")
                     Case Else
                         Call MakroKetteEin("TsmMakro")
                 End Select
