@@ -32,7 +32,6 @@ Partial Public Class FormNest01
                 Exit Function
             End If
             IswModel = swApp.ActiveDoc
-            Dim myConnection As New SQLiteConnection(ConnString)
             If Not IswModel Is Nothing Then
                 ' The value follows swDocumentTypes_e: 1 is a part, 2 an assembly and 3 a drawing,
                 ' which the menu's auto case relies on.

@@ -323,8 +323,6 @@ Partial Public Class FormNest01
                                                  ByVal e As ToolStripItemClickedEventArgs) _
         Handles ContextMenuStripTree.ItemClicked
         Me.Cursor = Cursors.WaitCursor
-        Dim altSelectedNode As String = ContextMenuStripTree.AccessibleName
-        Dim altText As String = ContextMenuStripTree.Text
         Dim itemCliked As String = e.ClickedItem.ToString
         Dim stTree() As String = TreeViewMKPub.SelectedNode.Text.Split("÷"c)
         For n As Integer = 0 To stTree.GetUpperBound(0)

@@ -289,8 +289,6 @@ Partial Public Class FormNest01
             Dim swBomFeature As BomFeature
             Dim lngIndex As Integer = -1
 
-            Dim ViewDispView As Object
-
             ' These casts expect the active document to be a drawing.
             IswDrawing = CType(IswModel, IDrawingDoc)
             IswSheet = CObj(IswModel).GetCurrentSheet
@@ -358,8 +356,7 @@ Partial Public Class FormNest01
                             lngIndex += 1
                             ReDim Preserve ArrViews(lngIndex), strBlatt(lngIndex)
 
-                            ViewDispView = swSelMgr.GetSelectedObject6(n, -1)
-                            ArrViews(lngIndex) = ViewDispView
+                            ArrViews(lngIndex) = swSelMgr.GetSelectedObject6(n, -1)
                             strBlatt(lngIndex) = IswSheet.GetName
                         End If
 

@@ -593,17 +593,15 @@ Partial Public Class FormNest01
     ''' </summary>
     Private Sub AddNeuMakroKetteFlow(ByVal FlowPan As FlowLayoutPanel, Name As String, Text As String, L As Long, H As Long, frbBack As Color)
         Try
-            Dim _pam = New Button()
+            Dim btn = New Button()
 
-            _pam.Name = Name
-            _pam.Text = Text
-            _pam.Font = New System.Drawing.Font("Arial", CType(9, Single), System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point)
+            btn.Name = Name
+            btn.Text = Text
+            btn.Font = New System.Drawing.Font("Arial", 9, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point)
 
-            _pam.ForeColor = Color.Black
-            _pam.BackColor = frbBack
-            _pam.Size = New System.Drawing.Size(L, H)
-
-            Dim btn As Button = _pam
+            btn.ForeColor = Color.Black
+            btn.BackColor = frbBack
+            btn.Size = New System.Drawing.Size(L, H)
 
             Dim conn As SQLiteConnection = New SQLiteConnection(ConnString)
             Dim cmd As SQLiteCommand
@@ -667,14 +665,14 @@ Partial Public Class FormNest01
 
             ToolTip1.SetToolTip(btn, strMakroTip)
 
-            _pam.ContextMenuStrip = ContextMenuMakroKette
-            _pam.FlatStyle = FlatStyle.Flat
-            _pam.FlatAppearance.BorderSize = 2
-            _pam.FlatAppearance.BorderColor = Color.Blue
+            btn.ContextMenuStrip = ContextMenuMakroKette
+            btn.FlatStyle = FlatStyle.Flat
+            btn.FlatAppearance.BorderSize = 2
+            btn.FlatAppearance.BorderColor = Color.Blue
             ' All chain buttons share this MouseDown handler and the one context menu; only the
             ' button's Name and Text tell which chain was clicked.
-            AddHandler _pam.MouseDown, AddressOf NeuMakroKette_Code
-            FlowPan.Controls.Add(_pam)
+            AddHandler btn.MouseDown, AddressOf NeuMakroKette_Code
+            FlowPan.Controls.Add(btn)
 
         Catch ex As Exception
             MessageBox.Show("AddNeuMakroKetteFlow: " & ex.Message)

@@ -31,10 +31,9 @@ Partial Public Class FormNest01
     Private Sub AddLabelflpButt(ByVal FlowPan As FlowLayoutPanel, ByVal Name As String, ByVal Text As String, ByVal L As Int64, ByVal H As Int64, ByVal frbBack As Color, ByVal strTextAllign As String)
         Try
             Dim LblBe As New Label With {.Name = Name, .Text = Text, .Font = New System.Drawing.Font("Arial", 10.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point), .ForeColor = Color.Black, .BackColor = frbBack, .Size = New System.Drawing.Size(L, H), .AutoSize = False, .TextAlign = ContentAlignment.MiddleRight}
-            Dim LabelNeu As Label = LblBe
-            FlowPan.Controls.Add(LabelNeu)
+            FlowPan.Controls.Add(LblBe)
             ' Only "MiddleCenter" changes the alignment. Any other value keeps MiddleRight.
-            If strTextAllign = "MiddleCenter" Then LabelNeu.TextAlign = ContentAlignment.MiddleCenter
+            If strTextAllign = "MiddleCenter" Then LblBe.TextAlign = ContentAlignment.MiddleCenter
 
         Catch ex As Exception
             MessageBox.Show("AddNeuMakroKetteFlow: " & ex.Message)
@@ -45,16 +44,15 @@ Partial Public Class FormNest01
     Private Sub AddTextBoxflpButt(ByVal FlowPan As FlowLayoutPanel, ByVal Name As String, ByVal Text As String, ByVal L As Int64, ByVal H As Int64, ByVal frbBack As Color, ByVal bolReadOnly As Boolean, ByVal CodeAdres As String)
         Try
             Dim TxtBe As New System.Windows.Forms.TextBox With {.Name = Name, .Text = Text, .Font = New System.Drawing.Font("Arial", 10.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point), .ForeColor = Color.Black, .BackColor = frbBack, .Size = New System.Drawing.Size(L, H), .AutoSize = True, .TextAlign = HorizontalAlignment.Center, .ReadOnly = bolReadOnly}
-            Dim TextBoxNeu As TextBox = TxtBe
             ' The handlers depend only on CodeAdres, and an unknown value adds a box with no
             ' handler. TxtSaveAfterChange dispatches on the control Name, so Name must be one of
             ' its cases for a change to be saved.
-            If CodeAdres = "YesNoDblClick" Then AddHandler TextBoxNeu.DoubleClick, AddressOf YesNoDblClick
-            If CodeAdres = "YesNoDblClick" Then AddHandler TextBoxNeu.Leave, AddressOf TxtSaveAfterChange
-            If CodeAdres = "TrueFalseDblClick" Then AddHandler TextBoxNeu.DoubleClick, AddressOf TrueFalseDblClick
-            If CodeAdres = "TxtSaveAfterChange" Then AddHandler TextBoxNeu.Leave, AddressOf TxtSaveAfterChange
-            If CodeAdres = "SelectedBlatDokumentDblClick" Then AddHandler TextBoxNeu.DoubleClick, AddressOf TxtSaveAfterChange
-            FlowPan.Controls.Add(TextBoxNeu)
+            If CodeAdres = "YesNoDblClick" Then AddHandler TxtBe.DoubleClick, AddressOf YesNoDblClick
+            If CodeAdres = "YesNoDblClick" Then AddHandler TxtBe.Leave, AddressOf TxtSaveAfterChange
+            If CodeAdres = "TrueFalseDblClick" Then AddHandler TxtBe.DoubleClick, AddressOf TrueFalseDblClick
+            If CodeAdres = "TxtSaveAfterChange" Then AddHandler TxtBe.Leave, AddressOf TxtSaveAfterChange
+            If CodeAdres = "SelectedBlatDokumentDblClick" Then AddHandler TxtBe.DoubleClick, AddressOf TxtSaveAfterChange
+            FlowPan.Controls.Add(TxtBe)
         Catch ex As Exception
             MessageBox.Show("AddTextBoxflpButt: " & ex.Message)
         End Try
@@ -70,12 +68,11 @@ Partial Public Class FormNest01
         Dim ListBoxNeu As ListBox = Nothing
         Try
             Dim LstBe As New System.Windows.Forms.ListBox With {.Name = Name, .Text = Text, .Font = New System.Drawing.Font("Arial", 10.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point), .ForeColor = Color.Black, .BackColor = frbBack, .Size = New System.Drawing.Size(L, H), .AutoSize = False, .Enabled = bolReadOnly}
-            Dim LstNeu As ListBox = LstBe
-            If CodeAdres = "LstBoxDblClick" Then AddHandler LstNeu.DoubleClick, AddressOf LstBoxDblClick
-            If CodeAdres = "SettingSave" Then AddHandler LstNeu.DoubleClick, AddressOf SettSaveListBox
-            FlowPan.Controls.Add(LstNeu)
-            LstNeu.Items.AddRange(arrArToIns)
-            ListBoxNeu = LstNeu
+            If CodeAdres = "LstBoxDblClick" Then AddHandler LstBe.DoubleClick, AddressOf LstBoxDblClick
+            If CodeAdres = "SettingSave" Then AddHandler LstBe.DoubleClick, AddressOf SettSaveListBox
+            FlowPan.Controls.Add(LstBe)
+            LstBe.Items.AddRange(arrArToIns)
+            ListBoxNeu = LstBe
         Catch ex As Exception
             MessageBox.Show("AddLstBoxflpButt: " & ex.Message)
         End Try

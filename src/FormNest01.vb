@@ -390,8 +390,6 @@ Partial Public Class FormNest01
         Me.Width = CInt(FormBreite - 40)
         Me.Height = CInt(FormHohe - 80)
 
-        Dim Kette As String = ""
-
         Try
             ' Left is already 20 here, so the screen search starts from a known point. This call
             ' also loads the TsmMakro menu, which the branch below may replace.
@@ -566,7 +564,7 @@ Partial Public Class FormNest01
                 ' intFormScreen ends as the index of the last screen whose horizontal span holds
                 ' Me.Left. Load sets Left to 20 beforehand, so this finds the screen containing
                 ' X=20.
-                If (Me.Left >= lngLeft(i)) And CLng(Me.Left) < (CLng(lngLeft(i)) + CLng(lngBre(i))) Then
+                If (Me.Left >= lngLeft(i)) And CLng(Me.Left) < (lngLeft(i) + lngBre(i)) Then
                     intFormScreen = i
                 End If
             Next
