@@ -59,20 +59,20 @@ Partial Public Class FormNest01
         ' percentage chosen below. Example: a 632 wide panel leaves 600; at FrdBreite 4 that is
         ' 150, times 0.96 gives 144; at FrdBreite 10 it is 60, times 0.96 gives 57.6, stored as
         ' 58.
-        Dim fun As Long = CLng(flpMakroWight / FrdBreite)
+        Dim ButtonBreite As Long = CLng(flpMakroWight / FrdBreite)
 
         ' The reduction stays between 3 and 5 percent for every allowed factor: 3 gives 3%, 5
         ' gives 5%, 7 about 4.7%, 9 gives 4.5%, 10 gives 4%. Every value left by the clamp above
         ' has a Case here.
         Select Case FrdBreite
             Case 3, 4, 5
-                fun = CLng(fun * ((100 - FrdBreite) / 100))
+                ButtonBreite = CLng(ButtonBreite * ((100 - FrdBreite) / 100))
             Case 6, 7
-                fun = CLng(fun * ((100 - FrdBreite / 1.5) / 100))
+                ButtonBreite = CLng(ButtonBreite * ((100 - FrdBreite / 1.5) / 100))
             Case 8, 9
-                fun = CLng(fun * ((100 - FrdBreite / 2) / 100))
+                ButtonBreite = CLng(ButtonBreite * ((100 - FrdBreite / 2) / 100))
             Case 10
-                fun = CLng(fun * ((100 - FrdBreite / 2.5) / 100))
+                ButtonBreite = CLng(ButtonBreite * ((100 - FrdBreite / 2.5) / 100))
         End Select
 
         FrdHeight = setTing.FaktorHohe
@@ -149,7 +149,7 @@ Partial Public Class FormNest01
                         ' After at least one row the arrays have been resized to exactly this
                         ' query's row count, so their upper bound equals index.
                         For index = 0 To ArrMakroName.GetUpperBound(0)
-                            AddNeuMakroKetteFlow(pnlTeil, ArrMakroName(index), ArrMakroText(index), fun, flpHeight, Color.White)
+                            AddNeuMakroKetteFlow(pnlTeil, ArrMakroName(index), ArrMakroText(index), ButtonBreite, flpHeight, Color.White)
                         Next
                     End If
 
@@ -193,7 +193,7 @@ Partial Public Class FormNest01
 
                     If Not index < 0 Then
                         For index = 0 To ArrMakroName.GetUpperBound(0)
-                            AddNeuMakroKetteFlow(pnlTeilBg, ArrMakroName(index), ArrMakroText(index), fun, flpHeight, Color.LightGray)
+                            AddNeuMakroKetteFlow(pnlTeilBg, ArrMakroName(index), ArrMakroText(index), ButtonBreite, flpHeight, Color.LightGray)
                         Next
                     End If
 
@@ -237,7 +237,7 @@ Partial Public Class FormNest01
 
                     If Not index < 0 Then
                         For index = 0 To ArrMakroName.GetUpperBound(0)
-                            AddNeuMakroKetteFlow(pnlBg, ArrMakroName(index), ArrMakroText(index), fun, flpHeight, Color.White)
+                            AddNeuMakroKetteFlow(pnlBg, ArrMakroName(index), ArrMakroText(index), ButtonBreite, flpHeight, Color.White)
                         Next
                     End If
 
@@ -281,7 +281,7 @@ Partial Public Class FormNest01
 
                     If Not index < 0 Then
                         For index = 0 To ArrMakroName.GetUpperBound(0)
-                            AddNeuMakroKetteFlow(pnlBgZei, ArrMakroName(index), ArrMakroText(index), fun, flpHeight, Color.LightGray)
+                            AddNeuMakroKetteFlow(pnlBgZei, ArrMakroName(index), ArrMakroText(index), ButtonBreite, flpHeight, Color.LightGray)
                         Next
                     End If
 
@@ -325,7 +325,7 @@ Partial Public Class FormNest01
 
                     If Not index < 0 Then
                         For index = 0 To ArrMakroName.GetUpperBound(0)
-                            AddNeuMakroKetteFlow(pnlZei, ArrMakroName(index), ArrMakroText(index), fun, flpHeight, Color.White)
+                            AddNeuMakroKetteFlow(pnlZei, ArrMakroName(index), ArrMakroText(index), ButtonBreite, flpHeight, Color.White)
                         Next
                     End If
 
@@ -369,7 +369,7 @@ Partial Public Class FormNest01
 
                     If Not index < 0 Then
                         For index = 0 To ArrMakroName.GetUpperBound(0)
-                            AddNeuMakroKetteFlow(pnlZeiTeil, ArrMakroName(index), ArrMakroText(index), fun, flpHeight, Color.LightGray)
+                            AddNeuMakroKetteFlow(pnlZeiTeil, ArrMakroName(index), ArrMakroText(index), ButtonBreite, flpHeight, Color.LightGray)
                         Next
                     End If
 
@@ -401,19 +401,19 @@ Partial Public Class FormNest01
                     pnlHeight = 38 * FrdHeight * (Int(index / FrdBreite) + 1)
                     lstHeight = lstHeight - (pnlHeight + 8)
 
-                    Dim pnlZeiTeilTeil As FlowLayoutPanel = New FlowLayoutPanel
-                    flpNestSw.Controls.Add(pnlZeiTeilTeil)
-                    pnlZeiTeilTeil.Name = "FlpZeiTeil"
-                    pnlZeiTeilTeil.Width = flpMakroWight
-                    pnlZeiTeilTeil.Height = pnlHeight
-                    pnlZeiTeilTeil.BackColor = Color.SkyBlue
-                    pnlZeiTeilTeil.AutoScroll = True
-                    pnlZeiTeilTeil.Controls.Clear()
-                    pnlZeiTeilTeil.BorderStyle = BorderStyle.FixedSingle
+                    Dim pnlTeilBgZei As FlowLayoutPanel = New FlowLayoutPanel
+                    flpNestSw.Controls.Add(pnlTeilBgZei)
+                    pnlTeilBgZei.Name = "FlpZeiTeil"
+                    pnlTeilBgZei.Width = flpMakroWight
+                    pnlTeilBgZei.Height = pnlHeight
+                    pnlTeilBgZei.BackColor = Color.SkyBlue
+                    pnlTeilBgZei.AutoScroll = True
+                    pnlTeilBgZei.Controls.Clear()
+                    pnlTeilBgZei.BorderStyle = BorderStyle.FixedSingle
 
                     If Not index < 0 Then
                         For index = 0 To ArrMakroName.GetUpperBound(0)
-                            AddNeuMakroKetteFlow(pnlZeiTeilTeil, ArrMakroName(index), ArrMakroText(index), fun, flpHeight, Color.LightGray)
+                            AddNeuMakroKetteFlow(pnlTeilBgZei, ArrMakroName(index), ArrMakroText(index), ButtonBreite, flpHeight, Color.LightGray)
                         Next
                     End If
 
@@ -463,7 +463,7 @@ Partial Public Class FormNest01
 
                     If Not index < 0 Then
                         For index = 0 To ArrMakroName.GetUpperBound(0)
-                            AddNeuMakroKetteFlow(pnlTeil, ArrMakroName(index), ArrMakroText(index), fun, flpHeight, Color.White)
+                            AddNeuMakroKetteFlow(pnlTeil, ArrMakroName(index), ArrMakroText(index), ButtonBreite, flpHeight, Color.White)
                         Next
                     End If
 
@@ -511,7 +511,7 @@ Partial Public Class FormNest01
 
                     If Not index < 0 Then
                         For index = 0 To ArrMakroName.GetUpperBound(0)
-                            AddNeuMakroKetteFlow(pnlBg, ArrMakroName(index), ArrMakroText(index), fun, flpHeight, Color.White)
+                            AddNeuMakroKetteFlow(pnlBg, ArrMakroName(index), ArrMakroText(index), ButtonBreite, flpHeight, Color.White)
                         Next
                     End If
 
@@ -558,7 +558,7 @@ Partial Public Class FormNest01
 
                     If Not index < 0 Then
                         For index = 0 To ArrMakroName.GetUpperBound(0)
-                            AddNeuMakroKetteFlow(pnlZei, ArrMakroName(index), ArrMakroText(index), fun, flpHeight, Color.White)
+                            AddNeuMakroKetteFlow(pnlZei, ArrMakroName(index), ArrMakroText(index), ButtonBreite, flpHeight, Color.White)
                         Next
                     End If
 
@@ -615,8 +615,8 @@ Partial Public Class FormNest01
             cmd.Parameters.AddWithValue("@MaccComm", Name & "÷%")
 
 
-            Dim ArrA() As String
-            ReDim ArrA(0)
+            Dim ArrTipZeilen() As String
+            ReDim ArrTipZeilen(0)
 
             Dim index As Integer = 0
             ' A failing enum query is reported, but the button is still created and added, with
@@ -624,15 +624,15 @@ Partial Public Class FormNest01
             Try
                 Dim r As SQLiteDataReader = cmd.ExecuteReader()
                 Do While r.Read()
-                    ReDim Preserve ArrA(index)
+                    ReDim Preserve ArrTipZeilen(index)
                     Dim strTemp() As String
                     ' When MaccComm contains ÷, only the text between the first and second ÷ is
                     ' shown before the Enum columns. Entries without ÷ show only the Enum columns.
                     strTemp = Split(r("MaccComm"), "÷")
                     If strTemp.GetUpperBound(0) > 0 Then
-                        ArrA(index) = strTemp(1) & "  -  " & r("Enum") & "  -  " & r("EnumWert") & "  -  " & r("EnumBool")
+                        ArrTipZeilen(index) = strTemp(1) & "  -  " & r("Enum") & "  -  " & r("EnumWert") & "  -  " & r("EnumBool")
                     Else
-                        ArrA(index) = r("Enum") & "  -  " & r("EnumWert") & "  -  " & r("EnumBool")
+                        ArrTipZeilen(index) = r("Enum") & "  -  " & r("EnumWert") & "  -  " & r("EnumBool")
                     End If
                     index = index + 1
                 Loop
@@ -651,14 +651,14 @@ Partial Public Class FormNest01
             Dim strMakroTip As String
             strMakroTip = "Bereich = " & WertStrAuslesen(ConnString, "tblMakroKette", "MakroKetteName", Name, "-x-", "-x-", "Bereich")
             ' index counts the rows read, so 0 means no matching entries or a failed query. In
-            ' that case ArrA was never filled and the notice is appended instead of list lines.
+            ' that case ArrTipZeilen was never filled and the notice is appended instead of list lines.
             If index = 0 Then
                 strMakroTip = strMakroTip & " " & "Keine MakroKette-Command Enumeration!!!"
             Else
-                ' ArrA was grown once per row, so its upper bound is index - 1 and every element
+                ' ArrTipZeilen was grown once per row, so its upper bound is index - 1 and every element
                 ' holds a line.
-                For index = 0 To ArrA.GetUpperBound(0)
-                    strMakroTip = strMakroTip & vbCrLf & ArrA(index)
+                For index = 0 To ArrTipZeilen.GetUpperBound(0)
+                    strMakroTip = strMakroTip & vbCrLf & ArrTipZeilen(index)
                 Next
             End If
 
