@@ -111,13 +111,13 @@ Partial Public Class FormNest01
                     Dim arrText As String() = Split(TreeNodeText, "÷")
 
                     ' IDMCC aus MakroKette ID
-                    Dim textBoxesA As Array = flpNestSw.Controls.Find("FlpMakroKette", True)
-                    Dim MKID As FlowLayoutPanel = CType(textBoxesA(0), FlowLayoutPanel)
-                    Dim IDMK As TextBox = CType(MKID.Controls.Find("ID", True)(0), TextBox)
+                    Dim arrFlp As Array = flpNestSw.Controls.Find("FlpMakroKette", True)
+                    Dim flpMK As FlowLayoutPanel = CType(arrFlp(0), FlowLayoutPanel)
+                    Dim IDMK As TextBox = CType(flpMK.Controls.Find("ID", True)(0), TextBox)
                     ' The row updated is the one named by the ID box, which the option panel fills
                     ' with the selected option's row ID. The box must hold an integer or the save
                     ' is skipped.
-                    Dim IDMKDouble As Int64 = CType(IDMK.Text, Int64)
+                    Dim IDMKLong As Int64 = CType(IDMK.Text, Int64)
                     Dim arr As String() = Split(ObjTxt, "÷")
                     Dim EnumWert As String = Trim(arr(0))
                     Dim StrTab As String = Strings.Right(EnumWert, 6)
@@ -130,7 +130,7 @@ Partial Public Class FormNest01
                         Exit Sub
                     End If
 
-                    TextUpdateId(ConnString, "tblMakroKetteCommandEnum", IDMKDouble, "EnumWert", EnumWert)
+                    TextUpdateId(ConnString, "tblMakroKetteCommandEnum", IDMKLong, "EnumWert", EnumWert)
                     ' Keeps the first six ÷ fields, puts the new value in field 6 and ends with "÷
                     ' +". A node text with fewer than six fields throws here, after the database
                     ' row has already been updated.
@@ -165,64 +165,64 @@ Partial Public Class FormNest01
             Select Case ObjName
                 Case "MakroKetteText", "SldPrt", "SldAsm", "SldDrw"
                     ' textBoxen in flpNestSw  flpMakroKette
-                    Dim textBoxesA As Array = flpNestSw.Controls.Find("FlpMakroKette", True)
-                    Dim MKID As FlowLayoutPanel = CType(textBoxesA(0), FlowLayoutPanel)
-                    Dim IDMK As TextBox = CType(MKID.Controls.Find("ID", True)(0), TextBox)
-                    Dim IDMKDouble As Int64 = CType(IDMK.Text, Int64)
+                    Dim arrFlp As Array = flpNestSw.Controls.Find("FlpMakroKette", True)
+                    Dim flpMK As FlowLayoutPanel = CType(arrFlp(0), FlowLayoutPanel)
+                    Dim IDMK As TextBox = CType(flpMK.Controls.Find("ID", True)(0), TextBox)
+                    Dim IDMKLong As Int64 = CType(IDMK.Text, Int64)
 
                     ' ObjName is also the column name, so these text box names must match the
                     ' tblMakroKette columns exactly.
-                    TextUpdateId(ConnString, "tblMakroKette", IDMKDouble, ObjName, ObjTxt)
+                    TextUpdateId(ConnString, "tblMakroKette", IDMKLong, ObjName, ObjTxt)
                     ' selectierter Treenode
                     Dim TreeNodeText As String = TreeViewMKPub.SelectedNode.Text
                     Dim arrText As String() = Split(TreeNodeText, "÷")
 
-                    IDMK = CType(MKID.Controls.Find("MakroKetteText", True)(0), TextBox)
+                    IDMK = CType(flpMK.Controls.Find("MakroKetteText", True)(0), TextBox)
                     Dim MakroKetteText As String = IDMK.Text
-                    IDMK = CType(MKID.Controls.Find("Bereich", True)(0), TextBox)
+                    IDMK = CType(flpMK.Controls.Find("Bereich", True)(0), TextBox)
                     Dim Bereich As String = IDMK.Text
-                    IDMK = CType(MKID.Controls.Find("SldPrt", True)(0), TextBox)
+                    IDMK = CType(flpMK.Controls.Find("SldPrt", True)(0), TextBox)
                     Dim SldPrt As String = IDMK.Text
-                    IDMK = CType(MKID.Controls.Find("SldAsm", True)(0), TextBox)
+                    IDMK = CType(flpMK.Controls.Find("SldAsm", True)(0), TextBox)
                     Dim SldAsm As String = IDMK.Text
-                    IDMK = CType(MKID.Controls.Find("SldDrw", True)(0), TextBox)
+                    IDMK = CType(flpMK.Controls.Find("SldDrw", True)(0), TextBox)
                     Dim SldDrw As String = IDMK.Text
                     ' Fields 2 to 6 come from the panel text boxes, and the old field 7 (Nutzung)
                     ' is kept, so the node text needs at least eight fields.
                     TreeViewMKPub.SelectedNode.Text = arrText(0) & "÷" & arrText(1) & "÷" & MakroKetteText & "÷" & Bereich & "÷" & SldPrt & "÷" & SldAsm & "÷" & SldDrw & "÷" & arrText(7)
                 Case "Bereich1", "Bereich2", "Bereich3", "Bereich4"
-                    Dim textBoxesA As Array = flpNestSw.Controls.Find("FlpMakroKette", True)
-                    Dim MKID As FlowLayoutPanel = CType(textBoxesA(0), FlowLayoutPanel)
-                    Dim IDMK As TextBox = CType(MKID.Controls.Find("ID", True)(0), TextBox)
-                    Dim IDMKDouble As Int64 = CType(IDMK.Text, Int64)
+                    Dim arrFlp As Array = flpNestSw.Controls.Find("FlpMakroKette", True)
+                    Dim flpMK As FlowLayoutPanel = CType(arrFlp(0), FlowLayoutPanel)
+                    Dim IDMK As TextBox = CType(flpMK.Controls.Find("ID", True)(0), TextBox)
+                    Dim IDMKLong As Int64 = CType(IDMK.Text, Int64)
 
-                    TextUpdateId(ConnString, "tblMakroKette", IDMKDouble, "Bereich", ObjTxt)
+                    TextUpdateId(ConnString, "tblMakroKette", IDMKLong, "Bereich", ObjTxt)
                     ' selectierter Treenode
                     Dim TreeNodeText As String = TreeViewMKPub.SelectedNode.Text
                     Dim arrText As String() = Split(TreeNodeText, "÷")
 
-                    IDMK = CType(MKID.Controls.Find("MakroKetteText", True)(0), TextBox)
+                    IDMK = CType(flpMK.Controls.Find("MakroKetteText", True)(0), TextBox)
                     Dim MakroKetteText As String = IDMK.Text
-                    IDMK = CType(MKID.Controls.Find(ObjName, True)(0), TextBox)
+                    IDMK = CType(flpMK.Controls.Find(ObjName, True)(0), TextBox)
                     Dim Bereich As String = IDMK.Text
-                    IDMK = CType(MKID.Controls.Find("Bereich", True)(0), TextBox)
+                    IDMK = CType(flpMK.Controls.Find("Bereich", True)(0), TextBox)
                     ' Copies the chosen range into the "Bereich" box first, so the panel and the
                     ' rebuilt node text both show the value just saved.
                     IDMK.Text = Bereich
-                    IDMK = CType(MKID.Controls.Find("SldPrt", True)(0), TextBox)
+                    IDMK = CType(flpMK.Controls.Find("SldPrt", True)(0), TextBox)
                     Dim SldPrt As String = IDMK.Text
-                    IDMK = CType(MKID.Controls.Find("SldAsm", True)(0), TextBox)
+                    IDMK = CType(flpMK.Controls.Find("SldAsm", True)(0), TextBox)
                     Dim SldAsm As String = IDMK.Text
-                    IDMK = CType(MKID.Controls.Find("SldDrw", True)(0), TextBox)
+                    IDMK = CType(flpMK.Controls.Find("SldDrw", True)(0), TextBox)
                     Dim SldDrw As String = IDMK.Text
                     TreeViewMKPub.SelectedNode.Text = arrText(0) & "÷" & arrText(1) & "÷" & MakroKetteText & "÷" & Bereich & "÷" & SldPrt & "÷" & SldAsm & "÷" & SldDrw & "÷" & arrText(7)
                 Case "Sort"
-                    Dim textBoxesA As Array = flpNestSw.Controls.Find("FlpMakroKette", True)
-                    Dim MKID As FlowLayoutPanel = CType(textBoxesA(0), FlowLayoutPanel)
-                    Dim IDMK As TextBox = CType(MKID.Controls.Find("ID", True)(0), TextBox)
-                    Dim IDMKDouble As Int64 = CType(IDMK.Text, Int64)
+                    Dim arrFlp As Array = flpNestSw.Controls.Find("FlpMakroKette", True)
+                    Dim flpMK As FlowLayoutPanel = CType(arrFlp(0), FlowLayoutPanel)
+                    Dim IDMK As TextBox = CType(flpMK.Controls.Find("ID", True)(0), TextBox)
+                    Dim IDMKLong As Int64 = CType(IDMK.Text, Int64)
 
-                    TextUpdateId(ConnString, "tblMakroKetteCommand", IDMKDouble, ObjName, ObjTxt)
+                    TextUpdateId(ConnString, "tblMakroKetteCommand", IDMKLong, ObjName, ObjTxt)
                     ' A new sort order changes the order of the nodes, so the whole tree is
                     ' rebuilt from the database instead of editing one node's text.
                     MakroKetteTreeView("MakroKetteName", MakroKetteNamePub)
