@@ -349,17 +349,17 @@ Partial Public Class FormNest01
                                                        FlowLayoutPanel)
                     flp.Controls.Clear()
                     ' For a panel 500 wide, the label width is 90 and the box width is 380.
-                    Dim tbId As Long = flp.Width / 5 - 10
-                    Dim tbName As Long = flp.Width / 5 * 4 - 20
-                    AddLabelflpButt(flp, "LblID", "ID", tbId, 30, Color.White, "-x-")
-                    AddTextBoxflpButt(flp, "ID", "0", tbName, 30, Color.WhiteSmoke, True, "-x-")
-                    AddLabelflpButt(flp, "LblMakroKetteName", "MakroKetteName", tbId, 30, Color.White, "-x-")
-                    AddTextBoxflpButt(flp, "MakroKetteName", MakroKetteNamePub, tbName, 30, Color.WhiteSmoke, True, "-x-")
+                    Dim LblBreite As Long = flp.Width / 5 - 10
+                    Dim BoxBreite As Long = flp.Width / 5 * 4 - 20
+                    AddLabelflpButt(flp, "LblID", "ID", LblBreite, 30, Color.White, "-x-")
+                    AddTextBoxflpButt(flp, "ID", "0", BoxBreite, 30, Color.WhiteSmoke, True, "-x-")
+                    AddLabelflpButt(flp, "LblMakroKetteName", "MakroKetteName", LblBreite, 30, Color.White, "-x-")
+                    AddTextBoxflpButt(flp, "MakroKetteName", MakroKetteNamePub, BoxBreite, 30, Color.WhiteSmoke, True, "-x-")
                     ' The command list is loaded only when it is missing and is cleared after use,
                     ' so every insert dialog reads it anew.
                     If IsNothing(CommandNameArr) Then CommNameArray(CommandNameArr)
-                    AddLabelflpButt(flp, "LblCommandName", "Befehle: (Dbl Click)", tbId, 30, Color.White, "-x-")
-                    AddLstBoxflpButt(flp, "LstBefehls", "LstBefehls", tbName, CLng(flp.Height * 0.9), Color.White, True,
+                    AddLabelflpButt(flp, "LblCommandName", "Befehle: (Dbl Click)", LblBreite, 30, Color.White, "-x-")
+                    AddLstBoxflpButt(flp, "LstBefehls", "LstBefehls", BoxBreite, CLng(flp.Height * 0.9), Color.White, True,
                                      "LstBoxDblClick", CommandNameArr)
                     If IsNothing(CommandNameArr) = False Then CommandNameArr = Nothing
                 Case "Expand MakroKette"
