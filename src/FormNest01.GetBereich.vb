@@ -173,7 +173,7 @@ Partial Public Class FormNest01
         Dim swRootCompFeatSub As IFeature
         Dim Part8SwFeatureData(0) As IFeature
         Dim swBaseFlangeFeatData As IBaseFlangeFeatureData
-        Dim sngBlechDicke As Double = 0.0
+        Dim dblBlechDicke As Double = 0.0
         Dim lngAnz As Long
 
         Dim strDocArt As String = "-x-"
@@ -183,25 +183,25 @@ Partial Public Class FormNest01
         Dim arrEnumGetMaßWertComm As Array
         Dim arrEnumGetBoolComm As Array
         Dim arrConfigNames() As String
-        Dim swConfig As Integer
+        Dim intConfigAnz As Integer
         Dim z As Integer
 
 
         swRootCompFeat = IswModel.FirstFeature()
         Do While Not IsNothing(swRootCompFeat)
 
-            ' The sngBlechDicke = 0 test means only the first SMBaseFlange sets the type and
+            ' The dblBlechDicke = 0 test means only the first SMBaseFlange sets the type and
             ' thickness. A later base flange is ignored.
-            If swRootCompFeat.GetTypeName2 = "SMBaseFlange" And sngBlechDicke = 0.0 Then
+            If swRootCompFeat.GetTypeName2 = "SMBaseFlange" And dblBlechDicke = 0.0 Then
                 strDocArt = "LT"
                 strBAsketch_LabKab = swRootCompFeat.Name
                 swBaseFlangeFeatData = swRootCompFeat.IGetDefinition()
-                sngBlechDicke = swBaseFlangeFeatData.Thickness
+                dblBlechDicke = swBaseFlangeFeatData.Thickness
                 ' Thickness is in metres. Going through a Long rounds it to whole micrometres,
                 ' so 0.0015000000001 becomes 1500 and then 0.0015, and the value written later
                 ' has no stray digits.
-                lngAnz = (sngBlechDicke * 1000000)
-                sngBlechDicke = lngAnz / 1000000
+                lngAnz = (dblBlechDicke * 1000000)
+                dblBlechDicke = lngAnz / 1000000
             End If
 
             If swRootCompFeat.GetTypeName2 = "SMBaseFlange" Or swRootCompFeat.GetTypeName2 = "EdgeFlange" Or swRootCompFeat.GetTypeName2 = "FlattenBends" Or swRootCompFeat.GetTypeName2 = "ProcessBends" Then
@@ -235,12 +235,12 @@ Partial Public Class FormNest01
 
             Case swDocumentTypes_e.swDocPART To swDocumentTypes_e.swDocASSEMBLY
                 arrConfigNames = IswModel.GetConfigurationNames
-                ' swConfig ends as the number of configurations, which is also the upper bound
+                ' intConfigAnz ends as the number of configurations, which is also the upper bound
                 ' once one empty name is appended. With two configurations it is 2, and the
                 ' loop below runs for indexes 0, 1 and 2, the last with an empty name.
-                swConfig = arrConfigNames.GetUpperBound(0) + 1
-                ReDim Preserve arrConfigNames(swConfig)
-                arrConfigNames(swConfig) = ""
+                intConfigAnz = arrConfigNames.GetUpperBound(0) + 1
+                ReDim Preserve arrConfigNames(intConfigAnz)
+                arrConfigNames(intConfigAnz) = ""
             Case swDocumentTypes_e.swDocDRAWING
                 ReDim Preserve arrConfigNames(0)
                 arrConfigNames(0) = ""
@@ -250,7 +250,7 @@ Partial Public Class FormNest01
         End Select
 
 
-        For z = 0 To swConfig
+        For z = 0 To intConfigAnz
             ' Index 0 of the EnumWert column holds the property for the type and index 1 the
             ' one for the thickness. So the table needs at least two rows for MaccCommName, in
             ' ID order.
@@ -259,14 +259,14 @@ Partial Public Class FormNest01
 
             If strDocArt = "LT" Or strDocArt = "LKT" Then 'wenn es LT oder LKT ist dann macht auch eine Eigenschaft für die Dicke ohne Pr+ Kz-
                 ' Thickness goes from metres to millimetres, e.g. 0.0015 becomes 1.5.
-                strEnum = EigAdd3(arrEnumGetMaßWertComm(1), 30, sngBlechDicke * 1000, 0, arrConfigNames(z))
+                strEnum = EigAdd3(arrEnumGetMaßWertComm(1), 30, dblBlechDicke * 1000, 0, arrConfigNames(z))
             End If
         Next z
 
 
         lstNestSw.Items.Add("******************* ModDocArtAuto ********************************* ")
         lstNestSw.Items.Add("Modell Dokument Art  = " & strDocArt)
-        lstNestSw.Items.Add("dblBlechDicke = " & CStr(sngBlechDicke))
+        lstNestSw.Items.Add("dblBlechDicke = " & CStr(dblBlechDicke))
         lstNestSw.Items.Add("******************* ModDocArtAuto ********************************* ")
         lstNestSw.Items.Add("")
         lstNestSw.SelectedIndex = lstNestSw.Items.Count - 1
@@ -376,7 +376,7 @@ Partial Public Class FormNest01
 
                     If IsNothing(DummyViews) Then Exit Sub 'Wenn ein aktives Blatt ohne Ansicht vorliegt
 
-                    Dim IndexVerdeckt As Integer = -1
+                    Dim IndexSichtbar As Integer = -1
                     For Each objVarView In DummyViews
                         IswView = CType(objVarView, IView)
 
@@ -384,10 +384,10 @@ Partial Public Class FormNest01
                         ' Hidden views are left out, so an index in ArrViews need not match
                         ' the position in GetViews.
                         If IswView.GetVisible Then
-                            IndexVerdeckt += 1
-                            ReDim Preserve ArrViews(IndexVerdeckt), strBlatt(IndexVerdeckt)
-                            ArrViews(IndexVerdeckt) = IswView
-                            strBlatt(IndexVerdeckt) = IswSheet.GetName
+                            IndexSichtbar += 1
+                            ReDim Preserve ArrViews(IndexSichtbar), strBlatt(IndexSichtbar)
+                            ArrViews(IndexSichtbar) = IswView
+                            strBlatt(IndexSichtbar) = IswSheet.GetName
                             lstNestSw.Items.Add("     ViewName:   " & IswView.Name)
 
                         End If
