@@ -296,8 +296,8 @@ Partial Public Class FormNest01
             Cursor = Cursors.WaitCursor
             lstNestSw.Items.Clear()
             Dim strArr() As String
-            Dim strBgr As String = ""
-            Dim strAct As String = ""
+            Dim strMakroKetteName As String = ""
+            Dim strMacCom As String = ""
 
             Dim arrIDNode = ArrayFillAlles(ConnString, "tblMakroKette", "ID", strFieldName, strFieldWert, "-x-", "-x-", "ID")
 
@@ -318,7 +318,7 @@ Partial Public Class FormNest01
             For I = 0 To arrIDNode.GetUpperBound(0)
 
                 NewRef = 0
-                strBgr = arrMakroKetteNameNode(I)
+                strMakroKetteName = arrMakroKetteNameNode(I)
 
                 ' Bez(0) and Ref(0) describe the chain node itself. Command and option entries are
                 ' appended after it.
@@ -328,18 +328,18 @@ Partial Public Class FormNest01
 
                 ' All five command queries must keep the same MakroKetteName filter and Sort order
                 ' so that index n matches across them.
-                Dim arrCommandID = ArrayFillAlles(ConnString, "tblMakroKetteCommand", "ID", "MakroKetteName", strBgr,
+                Dim arrCommandID = ArrayFillAlles(ConnString, "tblMakroKetteCommand", "ID", "MakroKetteName", strMakroKetteName,
                                                   "-x-", "-x-", "Sort")
                 Dim arrMakroKetteNameCommand = ArrayFillAlles(ConnString, "tblMakroKetteCommand", "MakroKetteName",
-                                                              "MakroKetteName", strBgr, "-x-", "-x-",
+                                                              "MakroKetteName", strMakroKetteName, "-x-", "-x-",
                                                               "Sort") ' sortier nach sort gibt Reihenfolge
                 Dim arrCommandName = ArrayFillAlles(ConnString, "tblMakroKetteCommand", "CommandName", "MakroKetteName",
-                                              strBgr, "-x-", "-x-",
+                                              strMakroKetteName, "-x-", "-x-",
                                               "Sort") ' sortier nach sort gibt Reihenfolge, liefert commandname
-                Dim arrMacCom = ArrayFillAlles(ConnString, "tblMakroKetteCommand", "MacCom", "MakroKetteName", strBgr,
+                Dim arrMacCom = ArrayFillAlles(ConnString, "tblMakroKetteCommand", "MacCom", "MakroKetteName", strMakroKetteName,
                                                "-x-", "-x-",
                                                "Sort") ' sortier nach sort gibt Reihenfolge, liefert MacCom
-                Dim arrSort = ArrayFillAlles(ConnString, "tblMakroKetteCommand", "Sort", "MakroKetteName", strBgr,
+                Dim arrSort = ArrayFillAlles(ConnString, "tblMakroKetteCommand", "Sort", "MakroKetteName", strMakroKetteName,
                                              "-x-", "-x-",
                                              "Sort") ' sortier nach sort gibt Reihenfolge, liefert sort
 
@@ -355,19 +355,19 @@ Partial Public Class FormNest01
                     ' 0 for each chain.
                     NewRef = NewRef + 1
 
-                    strAct = arrMacCom(n)
+                    strMacCom = arrMacCom(n)
                     ' Options are keyed by the command's full MacCom string and ordered by ID.
                     ' Index m stays aligned across these five queries.
                     Dim arrIDMakroKetteCommandEnum = ArrayFillAlles(ConnString, "tblMakroKetteCommandEnum", "ID",
-                                                                    "MaccComm", strAct, "-x-", "-x-", "ID")
+                                                                    "MaccComm", strMacCom, "-x-", "-x-", "ID")
                     Dim arrMaccComm = ArrayFillAlles(ConnString, "tblMakroKetteCommandEnum", "MaccComm", "MaccComm",
-                                                     strAct, "-x-", "-x-", "ID")
-                    Dim arrEnum = ArrayFillAlles(ConnString, "tblMakroKetteCommandEnum", "Enum", "MaccComm", strAct,
+                                                     strMacCom, "-x-", "-x-", "ID")
+                    Dim arrEnum = ArrayFillAlles(ConnString, "tblMakroKetteCommandEnum", "Enum", "MaccComm", strMacCom,
                                                  "-x-", "-x-", "ID")
                     Dim arrEnumWert = ArrayFillAlles(ConnString, "tblMakroKetteCommandEnum", "EnumWert", "MaccComm",
-                                                     strAct, "-x-", "-x-", "ID")
+                                                     strMacCom, "-x-", "-x-", "ID")
                     Dim arrEnumBool = ArrayFillAlles(ConnString, "tblMakroKetteCommandEnum", "EnumBool", "MaccComm",
-                                                     strAct, "-x-", "-x-", "ID")
+                                                     strMacCom, "-x-", "-x-", "ID")
 
                     ' Ref holds the tree position: "I" for the chain, "I.n" for a command and
                     ' "I.n.m" for an option. Ref, Bez and Vater stay parallel by index.
