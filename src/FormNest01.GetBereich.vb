@@ -171,7 +171,6 @@ Partial Public Class FormNest01
 
         Dim swRootCompFeat As IFeature
         Dim swRootCompFeatSub As IFeature
-        Dim Part8SwFeatureData(0) As IFeature
         Dim swBaseFlangeFeatData As IBaseFlangeFeatureData
         Dim dblBlechDicke As Double = 0.0
         Dim lngAnz As Long
