@@ -31,10 +31,9 @@ Partial Public Class FormNest01
     Private Sub AddLabelflpButt(ByVal FlowPan As FlowLayoutPanel, ByVal Name As String, ByVal Text As String, ByVal L As Int64, ByVal H As Int64, ByVal frbBack As Color, ByVal strTextAllign As String)
         Try
             Dim LblBe As New Label With {.Name = Name, .Text = Text, .Font = New System.Drawing.Font("Arial", 10.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point), .ForeColor = Color.Black, .BackColor = frbBack, .Size = New System.Drawing.Size(L, H), .AutoSize = False, .TextAlign = ContentAlignment.MiddleRight}
-            Dim LabelNeu As Label = LblBe
-            FlowPan.Controls.Add(LabelNeu)
+            FlowPan.Controls.Add(LblBe)
             ' Only "MiddleCenter" changes the alignment. Any other value keeps MiddleRight.
-            If strTextAllign = "MiddleCenter" Then LabelNeu.TextAlign = ContentAlignment.MiddleCenter
+            If strTextAllign = "MiddleCenter" Then LblBe.TextAlign = ContentAlignment.MiddleCenter
 
         Catch ex As Exception
             MessageBox.Show("AddNeuMakroKetteFlow: " & ex.Message)
@@ -45,16 +44,15 @@ Partial Public Class FormNest01
     Private Sub AddTextBoxflpButt(ByVal FlowPan As FlowLayoutPanel, ByVal Name As String, ByVal Text As String, ByVal L As Int64, ByVal H As Int64, ByVal frbBack As Color, ByVal bolReadOnly As Boolean, ByVal CodeAdres As String)
         Try
             Dim TxtBe As New System.Windows.Forms.TextBox With {.Name = Name, .Text = Text, .Font = New System.Drawing.Font("Arial", 10.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point), .ForeColor = Color.Black, .BackColor = frbBack, .Size = New System.Drawing.Size(L, H), .AutoSize = True, .TextAlign = HorizontalAlignment.Center, .ReadOnly = bolReadOnly}
-            Dim TextBoxNeu As TextBox = TxtBe
             ' The handlers depend only on CodeAdres, and an unknown value adds a box with no
             ' handler. TxtSaveAfterChange dispatches on the control Name, so Name must be one of
             ' its cases for a change to be saved.
-            If CodeAdres = "YesNoDblClick" Then AddHandler TextBoxNeu.DoubleClick, AddressOf YesNoDblClick
-            If CodeAdres = "YesNoDblClick" Then AddHandler TextBoxNeu.Leave, AddressOf TxtSaveAfterChange
-            If CodeAdres = "TrueFalseDblClick" Then AddHandler TextBoxNeu.DoubleClick, AddressOf TrueFalseDblClick
-            If CodeAdres = "TxtSaveAfterChange" Then AddHandler TextBoxNeu.Leave, AddressOf TxtSaveAfterChange
-            If CodeAdres = "SelectedBlatDokumentDblClick" Then AddHandler TextBoxNeu.DoubleClick, AddressOf TxtSaveAfterChange
-            FlowPan.Controls.Add(TextBoxNeu)
+            If CodeAdres = "YesNoDblClick" Then AddHandler TxtBe.DoubleClick, AddressOf YesNoDblClick
+            If CodeAdres = "YesNoDblClick" Then AddHandler TxtBe.Leave, AddressOf TxtSaveAfterChange
+            If CodeAdres = "TrueFalseDblClick" Then AddHandler TxtBe.DoubleClick, AddressOf TrueFalseDblClick
+            If CodeAdres = "TxtSaveAfterChange" Then AddHandler TxtBe.Leave, AddressOf TxtSaveAfterChange
+            If CodeAdres = "SelectedBlatDokumentDblClick" Then AddHandler TxtBe.DoubleClick, AddressOf TxtSaveAfterChange
+            FlowPan.Controls.Add(TxtBe)
         Catch ex As Exception
             MessageBox.Show("AddTextBoxflpButt: " & ex.Message)
         End Try
@@ -70,12 +68,11 @@ Partial Public Class FormNest01
         Dim ListBoxNeu As ListBox = Nothing
         Try
             Dim LstBe As New System.Windows.Forms.ListBox With {.Name = Name, .Text = Text, .Font = New System.Drawing.Font("Arial", 10.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point), .ForeColor = Color.Black, .BackColor = frbBack, .Size = New System.Drawing.Size(L, H), .AutoSize = False, .Enabled = bolReadOnly}
-            Dim LstNeu As ListBox = LstBe
-            If CodeAdres = "LstBoxDblClick" Then AddHandler LstNeu.DoubleClick, AddressOf LstBoxDblClick
-            If CodeAdres = "SettingSave" Then AddHandler LstNeu.DoubleClick, AddressOf SettSaveListBox
-            FlowPan.Controls.Add(LstNeu)
-            LstNeu.Items.AddRange(arrArToIns)
-            ListBoxNeu = LstNeu
+            If CodeAdres = "LstBoxDblClick" Then AddHandler LstBe.DoubleClick, AddressOf LstBoxDblClick
+            If CodeAdres = "SettingSave" Then AddHandler LstBe.DoubleClick, AddressOf SettSaveListBox
+            FlowPan.Controls.Add(LstBe)
+            LstBe.Items.AddRange(arrArToIns)
+            ListBoxNeu = LstBe
         Catch ex As Exception
             MessageBox.Show("AddLstBoxflpButt: " & ex.Message)
         End Try
@@ -114,13 +111,13 @@ Partial Public Class FormNest01
                     Dim arrText As String() = Split(TreeNodeText, "÷")
 
                     ' IDMCC aus MakroKette ID
-                    Dim textBoxesA As Array = flpNestSw.Controls.Find("FlpMakroKette", True)
-                    Dim MKID As FlowLayoutPanel = CType(textBoxesA(0), FlowLayoutPanel)
-                    Dim IDMK As TextBox = CType(MKID.Controls.Find("ID", True)(0), TextBox)
+                    Dim arrFlp As Array = flpNestSw.Controls.Find("FlpMakroKette", True)
+                    Dim flpMK As FlowLayoutPanel = CType(arrFlp(0), FlowLayoutPanel)
+                    Dim IDMK As TextBox = CType(flpMK.Controls.Find("ID", True)(0), TextBox)
                     ' The row updated is the one named by the ID box, which the option panel fills
                     ' with the selected option's row ID. The box must hold an integer or the save
                     ' is skipped.
-                    Dim IDMKDouble As Int64 = CType(IDMK.Text, Int64)
+                    Dim IDMKLong As Int64 = CType(IDMK.Text, Int64)
                     Dim arr As String() = Split(ObjTxt, "÷")
                     Dim EnumWert As String = Trim(arr(0))
                     Dim StrTab As String = Strings.Right(EnumWert, 6)
@@ -133,7 +130,7 @@ Partial Public Class FormNest01
                         Exit Sub
                     End If
 
-                    TextUpdateId(ConnString, "tblMakroKetteCommandEnum", IDMKDouble, "EnumWert", EnumWert)
+                    TextUpdateId(ConnString, "tblMakroKetteCommandEnum", IDMKLong, "EnumWert", EnumWert)
                     ' Keeps the first six ÷ fields, puts the new value in field 6 and ends with "÷
                     ' +". A node text with fewer than six fields throws here, after the database
                     ' row has already been updated.
@@ -168,64 +165,64 @@ Partial Public Class FormNest01
             Select Case ObjName
                 Case "MakroKetteText", "SldPrt", "SldAsm", "SldDrw"
                     ' textBoxen in flpNestSw  flpMakroKette
-                    Dim textBoxesA As Array = flpNestSw.Controls.Find("FlpMakroKette", True)
-                    Dim MKID As FlowLayoutPanel = CType(textBoxesA(0), FlowLayoutPanel)
-                    Dim IDMK As TextBox = CType(MKID.Controls.Find("ID", True)(0), TextBox)
-                    Dim IDMKDouble As Int64 = CType(IDMK.Text, Int64)
+                    Dim arrFlp As Array = flpNestSw.Controls.Find("FlpMakroKette", True)
+                    Dim flpMK As FlowLayoutPanel = CType(arrFlp(0), FlowLayoutPanel)
+                    Dim IDMK As TextBox = CType(flpMK.Controls.Find("ID", True)(0), TextBox)
+                    Dim IDMKLong As Int64 = CType(IDMK.Text, Int64)
 
                     ' ObjName is also the column name, so these text box names must match the
                     ' tblMakroKette columns exactly.
-                    TextUpdateId(ConnString, "tblMakroKette", IDMKDouble, ObjName, ObjTxt)
+                    TextUpdateId(ConnString, "tblMakroKette", IDMKLong, ObjName, ObjTxt)
                     ' selectierter Treenode
                     Dim TreeNodeText As String = TreeViewMKPub.SelectedNode.Text
                     Dim arrText As String() = Split(TreeNodeText, "÷")
 
-                    IDMK = CType(MKID.Controls.Find("MakroKetteText", True)(0), TextBox)
+                    IDMK = CType(flpMK.Controls.Find("MakroKetteText", True)(0), TextBox)
                     Dim MakroKetteText As String = IDMK.Text
-                    IDMK = CType(MKID.Controls.Find("Bereich", True)(0), TextBox)
+                    IDMK = CType(flpMK.Controls.Find("Bereich", True)(0), TextBox)
                     Dim Bereich As String = IDMK.Text
-                    IDMK = CType(MKID.Controls.Find("SldPrt", True)(0), TextBox)
+                    IDMK = CType(flpMK.Controls.Find("SldPrt", True)(0), TextBox)
                     Dim SldPrt As String = IDMK.Text
-                    IDMK = CType(MKID.Controls.Find("SldAsm", True)(0), TextBox)
+                    IDMK = CType(flpMK.Controls.Find("SldAsm", True)(0), TextBox)
                     Dim SldAsm As String = IDMK.Text
-                    IDMK = CType(MKID.Controls.Find("SldDrw", True)(0), TextBox)
+                    IDMK = CType(flpMK.Controls.Find("SldDrw", True)(0), TextBox)
                     Dim SldDrw As String = IDMK.Text
                     ' Fields 2 to 6 come from the panel text boxes, and the old field 7 (Nutzung)
                     ' is kept, so the node text needs at least eight fields.
                     TreeViewMKPub.SelectedNode.Text = arrText(0) & "÷" & arrText(1) & "÷" & MakroKetteText & "÷" & Bereich & "÷" & SldPrt & "÷" & SldAsm & "÷" & SldDrw & "÷" & arrText(7)
                 Case "Bereich1", "Bereich2", "Bereich3", "Bereich4"
-                    Dim textBoxesA As Array = flpNestSw.Controls.Find("FlpMakroKette", True)
-                    Dim MKID As FlowLayoutPanel = CType(textBoxesA(0), FlowLayoutPanel)
-                    Dim IDMK As TextBox = CType(MKID.Controls.Find("ID", True)(0), TextBox)
-                    Dim IDMKDouble As Int64 = CType(IDMK.Text, Int64)
+                    Dim arrFlp As Array = flpNestSw.Controls.Find("FlpMakroKette", True)
+                    Dim flpMK As FlowLayoutPanel = CType(arrFlp(0), FlowLayoutPanel)
+                    Dim IDMK As TextBox = CType(flpMK.Controls.Find("ID", True)(0), TextBox)
+                    Dim IDMKLong As Int64 = CType(IDMK.Text, Int64)
 
-                    TextUpdateId(ConnString, "tblMakroKette", IDMKDouble, "Bereich", ObjTxt)
+                    TextUpdateId(ConnString, "tblMakroKette", IDMKLong, "Bereich", ObjTxt)
                     ' selectierter Treenode
                     Dim TreeNodeText As String = TreeViewMKPub.SelectedNode.Text
                     Dim arrText As String() = Split(TreeNodeText, "÷")
 
-                    IDMK = CType(MKID.Controls.Find("MakroKetteText", True)(0), TextBox)
+                    IDMK = CType(flpMK.Controls.Find("MakroKetteText", True)(0), TextBox)
                     Dim MakroKetteText As String = IDMK.Text
-                    IDMK = CType(MKID.Controls.Find(ObjName, True)(0), TextBox)
+                    IDMK = CType(flpMK.Controls.Find(ObjName, True)(0), TextBox)
                     Dim Bereich As String = IDMK.Text
-                    IDMK = CType(MKID.Controls.Find("Bereich", True)(0), TextBox)
+                    IDMK = CType(flpMK.Controls.Find("Bereich", True)(0), TextBox)
                     ' Copies the chosen range into the "Bereich" box first, so the panel and the
                     ' rebuilt node text both show the value just saved.
                     IDMK.Text = Bereich
-                    IDMK = CType(MKID.Controls.Find("SldPrt", True)(0), TextBox)
+                    IDMK = CType(flpMK.Controls.Find("SldPrt", True)(0), TextBox)
                     Dim SldPrt As String = IDMK.Text
-                    IDMK = CType(MKID.Controls.Find("SldAsm", True)(0), TextBox)
+                    IDMK = CType(flpMK.Controls.Find("SldAsm", True)(0), TextBox)
                     Dim SldAsm As String = IDMK.Text
-                    IDMK = CType(MKID.Controls.Find("SldDrw", True)(0), TextBox)
+                    IDMK = CType(flpMK.Controls.Find("SldDrw", True)(0), TextBox)
                     Dim SldDrw As String = IDMK.Text
                     TreeViewMKPub.SelectedNode.Text = arrText(0) & "÷" & arrText(1) & "÷" & MakroKetteText & "÷" & Bereich & "÷" & SldPrt & "÷" & SldAsm & "÷" & SldDrw & "÷" & arrText(7)
                 Case "Sort"
-                    Dim textBoxesA As Array = flpNestSw.Controls.Find("FlpMakroKette", True)
-                    Dim MKID As FlowLayoutPanel = CType(textBoxesA(0), FlowLayoutPanel)
-                    Dim IDMK As TextBox = CType(MKID.Controls.Find("ID", True)(0), TextBox)
-                    Dim IDMKDouble As Int64 = CType(IDMK.Text, Int64)
+                    Dim arrFlp As Array = flpNestSw.Controls.Find("FlpMakroKette", True)
+                    Dim flpMK As FlowLayoutPanel = CType(arrFlp(0), FlowLayoutPanel)
+                    Dim IDMK As TextBox = CType(flpMK.Controls.Find("ID", True)(0), TextBox)
+                    Dim IDMKLong As Int64 = CType(IDMK.Text, Int64)
 
-                    TextUpdateId(ConnString, "tblMakroKetteCommand", IDMKDouble, ObjName, ObjTxt)
+                    TextUpdateId(ConnString, "tblMakroKetteCommand", IDMKLong, ObjName, ObjTxt)
                     ' A new sort order changes the order of the nodes, so the whole tree is
                     ' rebuilt from the database instead of editing one node's text.
                     MakroKetteTreeView("MakroKetteName", MakroKetteNamePub)
