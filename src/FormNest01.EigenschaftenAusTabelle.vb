@@ -13,7 +13,7 @@ Partial Public Class FormNest01
 
         ' 3 is the drawing value of swDocumentTypes_e. Only parts (1) and assemblies (2) are
         ' handled below.
-        If ActDocTyp = 3 Then
+        If ActDocTyp = swDocumentTypes_e.swDocDRAWING Then
             MessageBox.Show("Nicht für SLDDRW !!!")
             Exit Sub
         End If
@@ -78,16 +78,15 @@ Partial Public Class FormNest01
             ' arrIndex starts at -1, so the first added name overwrites element 0. If no option
             ' adds anything, element 0 stays Nothing.
             Dim arrConfig(0) As String
-            Dim arrttt() As String = IswModel.GetConfigurationNames
+            Dim arrConfigNames() As String = IswModel.GetConfigurationNames
             Dim arrIndex As Integer = -1
             Dim itm As String
-            Dim vNameWann As Boolean
             Dim myConfig As Configuration
             myConfig = IswModel.GetActiveConfiguration
             Dim ActConfigName As String = myConfig.Name
 
             Select Case ActDocTyp
-                Case 1, 2
+                Case swDocumentTypes_e.swDocPART, swDocumentTypes_e.swDocASSEMBLY
 
                     '------konfig(en)-------
 
@@ -125,7 +124,7 @@ Partial Public Class FormNest01
                     End If
 
                     If ArrEnumKonfigAbgl = "True" Then
-                        For Each itm In arrttt
+                        For Each itm In arrConfigNames
                             myConfig = IswModel.GetConfigurationByName(itm)
 
                             If myConfig.IsDerived Then
@@ -142,7 +141,7 @@ Partial Public Class FormNest01
                     ' Choosing all configurations replaces every entry collected above, so the
                     ' empty entry for the file properties has to be added again.
                     If ArrEnumKonfigAll = "True" Then
-                        arrConfig = arrttt
+                        arrConfig = arrConfigNames
                         If ArrEnumKonfigBenut = "True" Then
                             arrIndex = arrConfig.GetUpperBound(0) + 1
                             ReDim Preserve arrConfig(arrIndex)
@@ -158,10 +157,10 @@ Partial Public Class FormNest01
                     End If
 
 
-                Case 3
+                Case swDocumentTypes_e.swDocDRAWING
 
-                    ReDim Preserve arrttt(0)
-                    arrttt(0) = ""
+                    ReDim Preserve arrConfigNames(0)
+                    arrConfigNames(0) = ""
 
                     '--------------------
 
@@ -178,16 +177,14 @@ Partial Public Class FormNest01
 
             Dim gemessen As Double = 0
             Dim stringLT As String = "-x-"
-            Dim stringDto As String = "-x-"
             Dim stringWert As String = "-x-"
 
 
-            If ActDocTyp = 1 Then
+            If ActDocTyp = swDocumentTypes_e.swDocPART Then
 
 
                 Dim featTeilAll As IFeature = IswModel.FirstFeature
 
-                Dim arrFeat(0) As IFeature
                 Dim swFeatures As IFeature
 
                 While Not IsNothing(featTeilAll)
@@ -196,7 +193,6 @@ Partial Public Class FormNest01
                     If featTeilAll.GetTypeName2 = "SMBaseFlange" And gemessen = 0 Then
 
                         stringLT = "LT"
-                        Dim strFName As String = featTeilAll.Name
                         Dim swBFase As IBaseFlangeFeatureData
 
                         swBFase = featTeilAll.IGetDefinition
@@ -294,7 +290,7 @@ Partial Public Class FormNest01
 
             Next
 
-            Dim ArrEnumEigValueOrij(0) As String
+            Dim ArrEnumEigNameOrig(0) As String
 
             For j As Integer = 0 To arrConfig.GetUpperBound(0)
 
@@ -314,15 +310,15 @@ Partial Public Class FormNest01
 
                 If IsNothing(arrPropertyName) = False Then
 
-                    ' ArrEnumEigValueOrij is shared across configurations, but only indexes 0 to
+                    ' ArrEnumEigNameOrig is shared across configurations, but only indexes 0 to
                     ' arrCustomCounter are read, so leftover names from an earlier configuration
                     ' are ignored.
                     For i As Integer = LBound(arrPropertyName) To UBound(arrPropertyName)
 
                         arrCustomCounter += 1
 
-                        ReDim Preserve ArrEnumEigValueOrij(arrCustomCounter)
-                        ArrEnumEigValueOrij(arrCustomCounter) = arrPropertyName(i)
+                        ReDim Preserve ArrEnumEigNameOrig(arrCustomCounter)
+                        ArrEnumEigNameOrig(arrCustomCounter) = arrPropertyName(i)
                         Dim vntValBefor As String
                         Dim vnt As String
                         Dim TypVal As Integer
@@ -345,10 +341,10 @@ Partial Public Class FormNest01
                     For m As Integer = 0 To arrCustomCounter
                         Dim vork As Boolean = False
                         For n As Integer = 0 To ArrEnumEigName.GetUpperBound(0)
-                            If ArrEnumEigName(n) = ArrEnumEigValueOrij(m) Then vork = True
+                            If ArrEnumEigName(n) = ArrEnumEigNameOrig(m) Then vork = True
                         Next
                         If vork = False Then
-                            swCustProp.Delete2(ArrEnumEigValueOrij(m))
+                            swCustProp.Delete2(ArrEnumEigNameOrig(m))
                         End If
                     Next
 
@@ -359,7 +355,7 @@ Partial Public Class FormNest01
 
                     lstNestSw.Items.Add("-----------------------" & i)
 
-                    Dim bb As Boolean
+                    Dim bolVorhanden As Boolean
 
                     ' --------------------------------------------------------------------
                     Dim invWert As String = vbNullString
@@ -384,17 +380,17 @@ Partial Public Class FormNest01
                         lstNestSw.Items.Add("Name: " & ArrEnumEigName(i) & "    Value: " & invWert & "    Resolved value: " & vnt1)
                     Else                                                          '### nicht überschreiben          
 
-                        bb = False
+                        bolVorhanden = False
 
                         ' Only names missing from this configuration are added when overwriting is
                         ' off.
                         For f As Integer = 0 To arrCustomCounter
-                            If ArrEnumEigName(i) = ArrEnumEigValueOrij(f) Then
-                                bb = True
+                            If ArrEnumEigName(i) = ArrEnumEigNameOrig(f) Then
+                                bolVorhanden = True
                             End If
                         Next
 
-                        If bb = False Then
+                        If bolVorhanden = False Then
 
                             swCustProp.Get4(ArrEnumEigName(i), False, invWert, stringWert)
 
@@ -423,7 +419,7 @@ Partial Public Class FormNest01
 
             ' This only runs after a loop without errors. An exception leaves the last shown
             ' configuration active.
-            vNameWann = IswModel.ShowConfiguration2(ActConfigName)
+            IswModel.ShowConfiguration2(ActConfigName)
             IswModel.EditRebuild3()
 
             If swApp.CommandInProgress = True Then
