@@ -27,7 +27,7 @@ Partial Public Class FormNest01
             If swApp.CommandInProgress = False Then swApp.CommandInProgress = True
 
             ' Type 1 is a part; this routine works only on parts.
-            If ActDocTyp <> 1 Then
+            If ActDocTyp <> swDocumentTypes_e.swDocPART Then
                 MessageBox.Show("Nur für SLDPRT !!!")
                 If swApp.CommandInProgress = True Then swApp.CommandInProgress = False
                 Me.Cursor = Cursors.Default
@@ -150,7 +150,7 @@ Partial Public Class FormNest01
 
             Select Case ActDocTyp
 
-                Case 1, 2 'sldprt, sldasm
+                Case swDocumentTypes_e.swDocPART, swDocumentTypes_e.swDocASSEMBLY 'sldprt, sldasm
 
 
                     ' "0~0" means unset and "AktKonf" is handled further down. Any other value is
@@ -220,7 +220,7 @@ Partial Public Class FormNest01
                         ArrKonf(0) = Conf.Name
                     End If
 
-                Case 3 'sldrwd
+                Case swDocumentTypes_e.swDocDRAWING 'sldrwd
                     ReDim Preserve ArrKonf(0)
                     ArrKonf(0) = ""
 
