@@ -23,7 +23,7 @@ Partial Public Class FormNest01
                                        ByVal ArrEnumbol As Array)
         ActivatedDoc(lstNestSw)
         ' Type 3 is a drawing document, which has no separate drawing to save alongside it.
-        If ActDocTyp = 3 Then MessageBox.Show("Nicht für SLDDRW !!!") : Exit Sub
+        If ActDocTyp = swDocumentTypes_e.swDocDRAWING Then MessageBox.Show("Nicht für SLDDRW !!!") : Exit Sub
         Try
             ' E.: Erwartung gefüllt  A.: Annict Eingetreffen   @R.: Ergebniss Zuweisung
             Dim strSpeichere_Zeich As String = "" ' E.: Gefüllt 
@@ -91,14 +91,14 @@ Partial Public Class FormNest01
                     Me.Cursor = Cursors.Default
                     Exit Sub
                 End If
-                Dim tmpName As String = Replace(AktDocPfadName, ActDocExt, "SLDDRW")
+                Dim strZeichZielPfadName As String = Replace(AktDocPfadName, ActDocExt, "SLDDRW")
                 swApp.ActivateDoc(strDocZeichPfadName)
                 IswDrawing = swApp.ActiveDoc
                 ' From here on IswModel refers to the drawing, and it stays that way after the
                 ' method returns.
                 IswModel = IswDrawing
-                If IswModel.SaveAs(tmpName) = False Then
-                    lstNestSw.Items.Add("Zeichnung ist nicht gespeichert !    " & tmpName)
+                If IswModel.SaveAs(strZeichZielPfadName) = False Then
+                    lstNestSw.Items.Add("Zeichnung ist nicht gespeichert !    " & strZeichZielPfadName)
                     lstNestSw.Items.Add("  **********************   Model ohne Zeichnung gespeichert !!!   *****************************  ")
                     lstNestSw.Items.Add("")
                     lstNestSw.SelectedIndex = lstNestSw.Items.Count - 1
@@ -107,8 +107,8 @@ Partial Public Class FormNest01
                 End If
                 ' A True return from SaveAs is not taken as proof, so the file itself must also
                 ' exist on disk.
-                If IO.File.Exists(tmpName) = False Then
-                    lstNestSw.Items.Add("Zeichnung ist nicht gespeichert !    " & tmpName)
+                If IO.File.Exists(strZeichZielPfadName) = False Then
+                    lstNestSw.Items.Add("Zeichnung ist nicht gespeichert !    " & strZeichZielPfadName)
                     lstNestSw.Items.Add("  **********************   Model ohne Zeichnung gespeichert !!!   *****************************  ")
                     lstNestSw.Items.Add("")
                     lstNestSw.SelectedIndex = lstNestSw.Items.Count - 1
@@ -129,7 +129,6 @@ Partial Public Class FormNest01
     ''' </summary>
     Private Sub BgKompSpeichern(ByVal MaccCommName As String)
 
-        Dim bolActiv As Boolean = True
         ActivatedDoc(lstNestSw)
         Dim bolRueck As Boolean
         Dim AktDocPfadName As String = IswModel.GetPathName
@@ -152,7 +151,7 @@ Partial Public Class FormNest01
             MessageBox.Show("Aktives Dokument ist nicht gespeichert!!!")
         End If
         ' Type 2 is an assembly document. Parts and drawings stop here.
-        If Not ActDocTyp = 2 Then
+        If Not ActDocTyp = swDocumentTypes_e.swDocASSEMBLY Then
             lstNestSw.Items.Add(" Nur für Baugruppe  " & ActDocExt)
             lstNestSw.Items.Add("  **********************   Abgebrochen !!!   *****************************  ")
             lstNestSw.Items.Add("")
@@ -160,7 +159,6 @@ Partial Public Class FormNest01
             Me.Cursor = Cursors.Default
             Exit Sub
         End If
-        Dim selKomp As Component2 = Nothing
         Dim swSelMgr As ISelectionMgr = IswModel.SelectionManager
         ' Exactly one selected object is required. Mark -1 counts selections of any mark.
         If Not swSelMgr.GetSelectedObjectCount2(-1) = 1 Then MessageBox.Show("Kein Object Selected!!!") : Me.Cursor = Cursors.Default : Exit Sub
@@ -169,19 +167,18 @@ Partial Public Class FormNest01
         Dim SelTyp As Long = 0
         ' Selection indexes start at 1.
         SelTyp = swSelMgr.GetSelectedObjectType3(1, -1)
-        Dim selKomp3 As Component2
+        Dim selKomp As Component2
         Dim selCompModelName As String
         Dim selCompModelNameExt As String
-        Dim selCompModelPathname As String
         Dim selCompModelStrDrw As String
         Dim bolselCompModelStrDrwOpen As Boolean
         lstNestSw.Items.Add("swSelMgr.iGetSelectedObjectCount2   " & swSelMgr.GetSelectedObjectCount2(-1))
         lstNestSw.Items.Add("SelTyp  " & SelTyp)
         If SelTyp = swSelectType_e.swSelCOMPONENTS Then
             Dim selKompDoc As ModelDoc2
-            selKomp3 = swSelMgr.GetSelectedObjectsComponent4(1, -1)
-            If IsNothing(selKomp3) Then MessageBox.Show("Ausgewählte Objekt ist nicht zu kopieren!!!") : Me.Cursor = Cursors.Default : Exit Sub
-            selKompDoc = selKomp3.GetModelDoc2
+            selKomp = swSelMgr.GetSelectedObjectsComponent4(1, -1)
+            If IsNothing(selKomp) Then MessageBox.Show("Ausgewählte Objekt ist nicht zu kopieren!!!") : Me.Cursor = Cursors.Default : Exit Sub
+            selKompDoc = selKomp.GetModelDoc2
             ' A suppressed or lightweight component has no model document.
             If IsNothing(selKompDoc) Then MessageBox.Show("Ausgewählte Objekt ist nicht zu kopieren!!!") : Me.Cursor = Cursors.Default : Exit Sub
             KompName = Mid(selKompDoc.GetPathName, InStrRev(selKompDoc.GetPathName, "\") + 1)
@@ -246,18 +243,17 @@ Partial Public Class FormNest01
                 Exit Sub
             End If
             ActivatedDoc(lstNestSw)
-            Dim SourceFolder As String = AktDocPfadName
             ' The target is the top assembly's path with its extension text replaced by SLDDRW,
             ' so the drawing takes the assembly's name. For example, C:\A\Top.SLDASM gives
             ' C:\A\Top.SLDDRW, whether the component is a part or an assembly.
-            Dim tmpName As String = Replace(AktDocPfadName, Strings.Right(AktDocPfadName, 6), "SLDDRW")
+            Dim strZeichZielPfadName As String = Replace(AktDocPfadName, Strings.Right(AktDocPfadName, 6), "SLDDRW")
             swApp.ActivateDoc(selCompModelStrDrw)
             IswDrawing = swApp.ActiveDoc
             ' From here on IswModel refers to the drawing, not the model, and it stays that way
             ' after the method returns.
             IswModel = IswDrawing
-            If IswModel.SaveAs(tmpName) = False Then
-                lstNestSw.Items.Add("Zeichnung ist nicht gespeichert !    " & tmpName)
+            If IswModel.SaveAs(strZeichZielPfadName) = False Then
+                lstNestSw.Items.Add("Zeichnung ist nicht gespeichert !    " & strZeichZielPfadName)
                 lstNestSw.Items.Add("  **********************   Model ohne Zeichnung gespeichert !!!   *****************************  ")
                 lstNestSw.Items.Add("")
                 lstNestSw.SelectedIndex = lstNestSw.Items.Count - 1
@@ -266,8 +262,8 @@ Partial Public Class FormNest01
             End If
             ' A True return from SaveAs is not taken as proof, so the file itself must also exist
             ' on disk.
-            If IO.File.Exists(tmpName) = False Then
-                lstNestSw.Items.Add("Zeichnung ist nicht gespeichert !    " & tmpName)
+            If IO.File.Exists(strZeichZielPfadName) = False Then
+                lstNestSw.Items.Add("Zeichnung ist nicht gespeichert !    " & strZeichZielPfadName)
                 lstNestSw.Items.Add("  **********************   Model ohne Zeichnung gespeichert !!!   *****************************  ")
                 lstNestSw.Items.Add("")
                 lstNestSw.SelectedIndex = lstNestSw.Items.Count - 1
@@ -279,47 +275,47 @@ Partial Public Class FormNest01
             swApp.ActivateDoc(AktDocPfadName)
             ActivatedDoc(lstNestSw)
             Dim swFeat As Feature = IswModel.FirstFeature
-            Dim FtrfoldName As String
-            Dim swFtrFold As String
+            Dim strFeatNameNeu As String
+            Dim strFeatNameAlt As String
             While Not IsNothing(swFeat)
 
                 If swFeat.GetTypeName2 = "FtrFolder" Then
-                    swFtrFold = swFeat.Name
+                    strFeatNameAlt = swFeat.Name
                     ' Replace is case-sensitive and changes every occurrence of KompName. For
                     ' example, "Blech-Muster" with KompName "Blech" and Komp2DName "Blech2"
                     ' becomes "Blech2-Muster". A name without KompName is set to itself unchanged.
-                    FtrfoldName = Replace(swFtrFold, KompName, Komp2DName)
+                    strFeatNameNeu = Replace(strFeatNameAlt, KompName, Komp2DName)
 
                     ' Each rename works on the current selection, so the folder is selected by
                     ' name and type first, and the selection is not appended.
-                    IswModel.Extension.SelectByID2(swFtrFold, "FTRFOLDER", 0, 0, 0, False, 0, Nothing, swSelectOption_e.swSelectOptionDefault)
-                    IswModel.SelectedFeatureProperties(0, 0, 0, 0, 0, 0, 0, True, False, FtrfoldName)
+                    IswModel.Extension.SelectByID2(strFeatNameAlt, "FTRFOLDER", 0, 0, 0, False, 0, Nothing, swSelectOption_e.swSelectOptionDefault)
+                    IswModel.SelectedFeatureProperties(0, 0, 0, 0, 0, 0, 0, True, False, strFeatNameNeu)
                     lstNestSw.Items.Add("FtrFolder " & swFeat.Name)
-                    lstNestSw.Items.Add(swFtrFold & "   " & KompName & "   " & Komp2DName)
+                    lstNestSw.Items.Add(strFeatNameAlt & "   " & KompName & "   " & Komp2DName)
                     lstNestSw.SelectedIndex = lstNestSw.Items.Count - 1
                     ' A rebuild follows each rename before the next feature is read.
                     IswModel.EditRebuild3()
                 End If
                 If swFeat.GetTypeName2 = "DerivedHolePattern" Then
-                    swFtrFold = swFeat.Name
-                    FtrfoldName = Replace(swFtrFold, KompName, Komp2DName)
+                    strFeatNameAlt = swFeat.Name
+                    strFeatNameNeu = Replace(strFeatNameAlt, KompName, Komp2DName)
 
                     ' Derived hole patterns and local patterns are both selected under the type
                     ' COMPPATTERN.
-                    IswModel.Extension.SelectByID2(swFtrFold, "COMPPATTERN", 0, 0, 0, False, 0, Nothing, swSelectOption_e.swSelectOptionDefault)
-                    IswModel.SelectedFeatureProperties(0, 0, 0, 0, 0, 0, 0, True, False, FtrfoldName)
+                    IswModel.Extension.SelectByID2(strFeatNameAlt, "COMPPATTERN", 0, 0, 0, False, 0, Nothing, swSelectOption_e.swSelectOptionDefault)
+                    IswModel.SelectedFeatureProperties(0, 0, 0, 0, 0, 0, 0, True, False, strFeatNameNeu)
                     lstNestSw.Items.Add("DerivedHolePattern " & swFeat.Name)
-                    lstNestSw.Items.Add(swFtrFold & "   " & KompName & "   " & Komp2DName)
+                    lstNestSw.Items.Add(strFeatNameAlt & "   " & KompName & "   " & Komp2DName)
                     IswModel.EditRebuild3()
                 End If
                 If swFeat.GetTypeName2 = "LocalLPattern" Then
-                    swFtrFold = swFeat.Name
-                    FtrfoldName = Replace(swFtrFold, KompName, Komp2DName)
+                    strFeatNameAlt = swFeat.Name
+                    strFeatNameNeu = Replace(strFeatNameAlt, KompName, Komp2DName)
 
-                    IswModel.Extension.SelectByID2(swFtrFold, "COMPPATTERN", 0, 0, 0, False, 0, Nothing, swSelectOption_e.swSelectOptionDefault)
-                    IswModel.SelectedFeatureProperties(0, 0, 0, 0, 0, 0, 0, True, False, FtrfoldName)
+                    IswModel.Extension.SelectByID2(strFeatNameAlt, "COMPPATTERN", 0, 0, 0, False, 0, Nothing, swSelectOption_e.swSelectOptionDefault)
+                    IswModel.SelectedFeatureProperties(0, 0, 0, 0, 0, 0, 0, True, False, strFeatNameNeu)
                     lstNestSw.Items.Add("DerivedHolePattern " & swFeat.Name)
-                    lstNestSw.Items.Add(swFtrFold & "   " & KompName & "   " & Komp2DName)
+                    lstNestSw.Items.Add(strFeatNameAlt & "   " & KompName & "   " & Komp2DName)
                     IswModel.EditRebuild3()
                 End If
                 swFeat = swFeat.GetNextFeature
