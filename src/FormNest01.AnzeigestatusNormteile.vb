@@ -1,4 +1,5 @@
 Imports SolidWorks.Interop.sldworks
+Imports SolidWorks.Interop.swconst
 
 Partial Public Class FormNest01
     Inherits System.Windows.Forms.Form
@@ -31,7 +32,7 @@ Partial Public Class FormNest01
             Dim swConfChildComps As Object
             Dim bolStatus As Boolean
             Dim strActiveConfigName As String
-            Dim intStatus1 As Integer
+            Dim intStatusAnzahl As Integer
             Dim swChildComp As Component2
             Dim swModel As IModelDoc2
             Dim iCompType As Integer
@@ -95,13 +96,13 @@ Partial Public Class FormNest01
 
             ' Document type 1 is a part. All of its display states are removed, and only the
             ' "Anzeigestatus Teile" state is recreated.
-            If IswModel.GetType = "1" Then
+            If IswModel.GetType = swDocumentTypes_e.swDocPART Then
                 swActiveConfiguration = IswModel.GetActiveConfiguration()
                 ' The names are captured before deleting, so each deletion uses a saved name and
                 ' later indices do not shift.
                 AnzeigeStatusNamenArray = swActiveConfiguration.GetDisplayStates   'Namensliste beschaffen
-                intStatus1 = swActiveConfiguration.GetDisplayStatesCount()
-                For i = 0 To intStatus1 - 1
+                intStatusAnzahl = swActiveConfiguration.GetDisplayStatesCount()
+                For i = 0 To intStatusAnzahl - 1
                     bolStatus = swActiveConfiguration.DeleteDisplayState(AnzeigeStatusNamenArray(i))
                 Next i
                 If Not strAnzeigestatusTeile = "0~0" Then
@@ -112,24 +113,24 @@ Partial Public Class FormNest01
             End If
 
             ' Document type 2 is an assembly.
-            If IswModel.GetType = "2" Then
+            If IswModel.GetType = swDocumentTypes_e.swDocASSEMBLY Then
                 swActiveConfiguration = IswModel.GetActiveConfiguration()
                 ' Child component of active configuration
                 swConfRoot = swActiveConfiguration.GetRootComponent3(True)
                 swConfChildComps = swConfRoot.GetChildren()
                 AnzeigeStatusNamenArray = swActiveConfiguration.GetDisplayStates   'Namensliste beschaffen
 
-                intStatus1 = swActiveConfiguration.GetDisplayStatesCount()
+                intStatusAnzahl = swActiveConfiguration.GetDisplayStatesCount()
 
                 ' With the delete option, every existing state is removed. Otherwise only states
                 ' whose names match one of the three settings are tested for removal, and all
                 ' others are kept.
                 If bolAnzeigestatusAndereStatusLoeschen = True Then
-                    For i = 0 To intStatus1 - 1
+                    For i = 0 To intStatusAnzahl - 1
                         bolStatus = swActiveConfiguration.DeleteDisplayState(AnzeigeStatusNamenArray(i))
                     Next i
                 Else
-                    For i = 0 To intStatus1 - 1
+                    For i = 0 To intStatusAnzahl - 1
                         If AnzeigeStatusNamenArray(i) = strAnzeigestatus1 And bolStatusAktiv1 = False Then
                             bolStatus = swActiveConfiguration.DeleteDisplayState(AnzeigeStatusNamenArray(i))
                         End If
@@ -146,9 +147,9 @@ Partial Public Class FormNest01
 
                 ' Re-read after the deletions so the existence check below sees the current list.
                 AnzeigeStatusNamenArray = swActiveConfiguration.GetDisplayStates   'Namensliste beschaffen
-                intStatus1 = swActiveConfiguration.GetDisplayStatesCount()
+                intStatusAnzahl = swActiveConfiguration.GetDisplayStatesCount()
                 Dim bolAnzeigestatus1Erzeugen As Boolean = True
-                For i = 0 To intStatus1 - 1
+                For i = 0 To intStatusAnzahl - 1
                     If strAnzeigestatus1 = AnzeigeStatusNamenArray(i) Then bolAnzeigestatus1Erzeugen = False
                 Next i
                 ' An existing state 1 is reused. States 2 and 3 further down are always created,
@@ -174,7 +175,7 @@ Partial Public Class FormNest01
                 Dim intBaugruppe As Integer = -1
                 Dim intSelByIDStr As Integer = -1
                 Dim strPropWertEv As String = "-x-"
-                Dim strPropWertName As String = "-x-"
+                Dim strPropWert As String = "-x-"
 
                 ' Only the top-level children are walked. Nested components are reached by
                 ' switching the sub-assembly's referenced display state.
@@ -201,7 +202,7 @@ Partial Public Class FormNest01
                             Dim swCustPropMgrFast As ICustomPropertyManager
 
                             swCustPropMgrFast = swModel.Extension.CustomPropertyManager("")
-                            swCustPropMgrFast.Get4("IsFastener", False, strPropWertName, strPropWertEv)
+                            swCustPropMgrFast.Get4("IsFastener", False, strPropWert, strPropWertEv)
                             lstNestSw.Items.Add("bolIsKompFastener = " & CStr(bolIsKompFastener))
                             Try
                                 If strPropWertEv = "1" Then
@@ -239,7 +240,7 @@ Partial Public Class FormNest01
                         Else
                             ' Only non-standard components that are assemblies are collected. They
                             ' get their referenced display state switched.
-                            If iModelType = "2" Then
+                            If iModelType = swDocumentTypes_e.swDocASSEMBLY Then
                                 intBaugruppe = intBaugruppe + 1
                                 ReDim Preserve strBaugruppe(intBaugruppe)
                                 strBaugruppe(intBaugruppe) = swChildComp.GetSelectByIDString
@@ -260,7 +261,7 @@ Partial Public Class FormNest01
                     SelByID = SelByID + 1
                     ' Append is True so the selection accumulates. ClearSelection2 before the loop
                     ' keeps an older selection out of the show call.
-                    bolStatus = IswModel.Extension.SelectByID2(strSelByIDStr(i), "COMPONENT", 0, 0, 0, True, 0, Nothing, 0)
+                    bolStatus = IswModel.Extension.SelectByID2(strSelByIDStr(i), "COMPONENT", 0, 0, 0, True, 0, Nothing, swSelectOption_e.swSelectOptionDefault)
                 Next i
                 IswModel.ShowComponent2()
                 IswModel.ClearSelection2(True)
@@ -300,7 +301,7 @@ Partial Public Class FormNest01
                     ' HideComponent2 is called.
                     For i = 0 To intTeileAuszublend
                         SelByID = SelByID + 1
-                        bolStatus = IswModel.Extension.SelectByID2(strTeilAuszublend(i), "COMPONENT", 0, 0, 0, True, 0, Nothing, 0)
+                        bolStatus = IswModel.Extension.SelectByID2(strTeilAuszublend(i), "COMPONENT", 0, 0, 0, True, 0, Nothing, swSelectOption_e.swSelectOptionDefault)
                     Next i
                     IswModel.HideComponent2()
                     IswModel.ClearSelection2(True)
@@ -335,7 +336,7 @@ Partial Public Class FormNest01
                     ' State 3 hides all standard parts, patterned or not.
                     For i = 0 To intTeile
                         SelByID = SelByID + 1
-                        bolStatus = IswModel.Extension.SelectByID2(strTeile(i), "COMPONENT", 0, 0, 0, True, 0, Nothing, 0)
+                        bolStatus = IswModel.Extension.SelectByID2(strTeile(i), "COMPONENT", 0, 0, 0, True, 0, Nothing, swSelectOption_e.swSelectOptionDefault)
                     Next i
                     IswModel.HideComponent2()
                     IswModel.ClearSelection2(True)
