@@ -19,7 +19,6 @@ Partial Public Class FormNest01
         'Neues Teil öffnen
 
         Dim strFolderPath = My.Application.Info.DirectoryPath
-        Dim strOptionTxtFilePath As String = strFolderPath & "\" & "BlechStepSave.txt"
 
         ' "-x-" means the setting was not found. Any read-only value other than "False", including
         ' this default, requires the document to be open read-only.
@@ -29,7 +28,6 @@ Partial Public Class FormNest01
         Dim strLogFileLogOpen As String = "-x-"
         Dim strLogFileStepErstellen As String = "-x-"
         Dim strLogFileNewTeilOpen As String = "-x-"
-        Dim strOptions() As String
         Dim strBolWizardHoleFeatureData As String = "False"
 
 
@@ -50,10 +48,6 @@ Partial Public Class FormNest01
             If ArrEnumName(intCount) = "WizardHoleFeatureData in Log File" Then strBolWizardHoleFeatureData = ArrEnumWert(intCount)
         Next
 
-        Dim swAssem As SldWorks
-        Dim swModel As ModelDoc2
-        Dim swModelDocExt As ModelDocExtension
-        Dim swConfig As Configuration
 
         IswModel = swApp.ActiveDoc
         If IsNothing(IswModel) Then
@@ -134,8 +128,6 @@ Partial Public Class FormNest01
         End If
 
         'Neue Derived Konfiguration  ---------------------------------------
-        Dim strDelivConfName As String
-        Dim strKonstJN As String
 
         Dim strTeilKonfNameEnd As String = Strings.Right(strTeilKonfName, 3)
 
@@ -163,13 +155,11 @@ Partial Public Class FormNest01
         Dim lngSelManBuffReleFac As Long = 0
 
         Dim strSketchName(0) As String
-        Dim swSketchName(0) As Entity
+        Dim swSketchPlane(0) As Entity
         Dim dblSketchNamePlanePunkte(2, 0) As Double
         Dim swFeatMan As FeatureManager = IswModel.FeatureManager
         Dim swMatrix As MathTransform
         Dim swModExt As ModelDocExtension = IswModel.Extension
-        Dim strTeilNameFilterFlag As String = ""
-        Dim strBoselWarum As String = ""
         Dim strSelInfo As String = ""
         Dim strNameLayoutSkizze As String = ""
         Dim swSelMgr As SelectionMgr = IswModel.SelectionManager
@@ -189,7 +179,6 @@ Partial Public Class FormNest01
         Dim bolBlechExist, bolBlBigExist As Boolean
         Dim swFeat8 As IFeature
         Dim strFeatTypeName8 As String
-        Dim strFeatTypeName1, strFeatTypeName2 As String
 
         ' This first pass only checks which sheet-metal features exist. Without an SMBaseFlange,
         ' nothing further is changed.
@@ -234,7 +223,7 @@ Partial Public Class FormNest01
         Dim swMatvect As MathVector
         Dim swMatvect2 As MathVector
 
-        Dim swSketchAdress As RefPlane
+        Dim swRefPlane As RefPlane
         Dim swSketchPtVectArr(2) As Object
 
         Dim swFeat As IFeature
@@ -262,11 +251,11 @@ Partial Public Class FormNest01
                         With swSketch
                             ' A sketch on a model face, or with no reference, gives Nothing and is
                             ' passed over.
-                            swSketchAdress = TryCast(.GetReferenceEntity(lngSelManBuffReleFac), RefPlane)
+                            swRefPlane = TryCast(.GetReferenceEntity(lngSelManBuffReleFac), RefPlane)
 
-                            If IsNothing(swSketchAdress) Then
+                            If IsNothing(swRefPlane) Then
                             Else
-                                swFeat3 = swSketchAdress
+                                swFeat3 = swRefPlane
                                 swSketchDefinition = swFeat3.GetDefinition
                                 ' Selections opened here must be released by ReleaseSelectionAccess
                                 ' before the definition is left.
@@ -278,17 +267,17 @@ Partial Public Class FormNest01
                                 swSketchDefinition.ReleaseSelectionAccess
 
                                 ' intFlangeCount indexes three parallel arrays (strSketchName,
-                                ' dblSketchNamePlanePunkte, swSketchName). All three are grown
+                                ' dblSketchNamePlanePunkte, swSketchPlane). All three are grown
                                 ' together so they stay the same length. strSketchName holds the
                                 ' name of the owning flange feature.
                                 intFlangeCount = intFlangeCount + 1
                                 ReDim Preserve strSketchName(intFlangeCount)
                                 ReDim Preserve dblSketchNamePlanePunkte(2, intFlangeCount)
-                                ReDim Preserve swSketchName(intFlangeCount)
+                                ReDim Preserve swSketchPlane(intFlangeCount)
 
-                                swSketchName(intFlangeCount) = swFeat3
+                                swSketchPlane(intFlangeCount) = swFeat3
                                 strSketchName(intFlangeCount) = swFeat.Name
-                                swMatrix = swSketchAdress.Transform
+                                swMatrix = swRefPlane.Transform
 
                                 ' The sketch plane's local Z axis (0,0,1) is mapped through the
                                 ' plane transform, which gives the plane normal in model
@@ -358,10 +347,10 @@ Partial Public Class FormNest01
 
         ' Both lists start as Nothing with a maximum of -1. The loops 0 To -1 then do not run when
         ' no feature was found.
-        Dim strCutsName() As IFeature = Nothing
+        Dim feaCuts() As IFeature = Nothing
         Dim intCutsNameMax As Integer = -1
 
-        Dim strFeChaName() As IFeature = Nothing
+        Dim feaFeCha() As IFeature = Nothing
         Dim intFeChaMax As Integer = -1
 
         'Reihenfolge Eckausschnitte:swFeat8
@@ -371,28 +360,28 @@ Partial Public Class FormNest01
             ' collects the feature.
             If swFeat8.GetTypeName2 = "Chamfer" Or swFeat8.GetTypeName = "Chamfer" Then
                 intFeChaMax = intFeChaMax + 1
-                ReDim Preserve strFeChaName(intFeChaMax)
-                strFeChaName(intFeChaMax) = swFeat8
+                ReDim Preserve feaFeCha(intFeChaMax)
+                feaFeCha(intFeChaMax) = swFeat8
             End If
 
             If swFeat8.GetTypeName2 = "Fillet" Or swFeat8.GetTypeName = "Fillet" Then
                 intFeChaMax = intFeChaMax + 1
-                ReDim Preserve strFeChaName(intFeChaMax)
-                strFeChaName(intFeChaMax) = swFeat8
+                ReDim Preserve feaFeCha(intFeChaMax)
+                feaFeCha(intFeChaMax) = swFeat8
             End If
             If swFeat8.GetTypeName2 = "HoleWzd" Or swFeat8.GetTypeName = "HoleWzd" Then
                 intCutsNameMax = intCutsNameMax + 1
-                ReDim Preserve strCutsName(intCutsNameMax)
-                strCutsName(intCutsNameMax) = swFeat8
+                ReDim Preserve feaCuts(intCutsNameMax)
+                feaCuts(intCutsNameMax) = swFeat8
             End If
             swFeat8 = swFeat8.GetNextFeature
         Loop
         For intCutsNameCount = 0 To intCutsNameMax
-            lstNestSw.Items.Add("HoleWizard: " & strCutsName(intCutsNameCount).GetTypeName2 & "          " & strCutsName(intCutsNameCount).Name)
+            lstNestSw.Items.Add("HoleWizard: " & feaCuts(intCutsNameCount).GetTypeName2 & "          " & feaCuts(intCutsNameCount).Name)
         Next
 
         For intFeChaCount = 0 To intFeChaMax
-            lstNestSw.Items.Add("Fillet/Chamfer: " & strFeChaName(intFeChaCount).GetTypeName2 & "          " & strFeChaName(intFeChaCount).Name)
+            lstNestSw.Items.Add("Fillet/Chamfer: " & feaFeCha(intFeChaCount).GetTypeName2 & "          " & feaFeCha(intFeChaCount).Name)
         Next
 
 
@@ -400,30 +389,30 @@ Partial Public Class FormNest01
         ' chamfers, each in feature-tree order. A single True result marks bolStepExportErfolg.
         For intCutsNameCount = 0 To intCutsNameMax
             Dim swWizHoleFeatData As WizardHoleFeatureData2
-            swWizHoleFeatData = strCutsName(intCutsNameCount).GetDefinition
-            bolBuffer = BolFeatHoleWzd(strCutsName(intCutsNameCount), swWizHoleFeatData, dblBlechDicke, strBolWizardHoleFeatureData)
+            swWizHoleFeatData = feaCuts(intCutsNameCount).GetDefinition
+            bolBuffer = BolFeatHoleWzd(feaCuts(intCutsNameCount), swWizHoleFeatData, dblBlechDicke, strBolWizardHoleFeatureData)
             If bolBuffer = True Then bolStepExportErfolg = True
-            lstNestSw.Items.Add("HoleWizard: " & strCutsName(intCutsNameCount).Name & "  bolReturn: " & bolBuffer)
+            lstNestSw.Items.Add("HoleWizard: " & feaCuts(intCutsNameCount).Name & "  bolReturn: " & bolBuffer)
             lstNestSw.Items.Add("---")
             ' Selecting the last entry scrolls the list to the newest log line.
             lstNestSw.SelectedIndex = lstNestSw.Items.Count - 1
         Next
 
         For intFeChaCount = 0 To intFeChaMax
-            If strFeChaName(intFeChaCount).GetTypeName2 = "Fillet" Or strFeChaName(intFeChaCount).GetTypeName = "Fillet" Then
-                bolBuffer = BolFeatChamferFillet(strFeChaName(intFeChaCount), dblSketchNamePlanePunkte, strSketchName, intFlangeCount, dblBlechDicke, True, Nothing)
+            If feaFeCha(intFeChaCount).GetTypeName2 = "Fillet" Or feaFeCha(intFeChaCount).GetTypeName = "Fillet" Then
+                bolBuffer = BolFeatChamferFillet(feaFeCha(intFeChaCount), dblSketchNamePlanePunkte, strSketchName, intFlangeCount, dblBlechDicke, True, Nothing)
                 If bolBuffer = True Then bolStepExportErfolg = True
-                lstNestSw.Items.Add("Fillet/Chamfer:: " & strFeChaName(intFeChaCount).Name & "  bolReturn: " & bolBuffer)
+                lstNestSw.Items.Add("Fillet/Chamfer:: " & feaFeCha(intFeChaCount).Name & "  bolReturn: " & bolBuffer)
                 lstNestSw.Items.Add("---")
                 lstNestSw.SelectedIndex = lstNestSw.Items.Count - 1
             End If
         Next
 
         For intFeChaCount = 0 To intFeChaMax
-            If strFeChaName(intFeChaCount).GetTypeName2 = "Chamfer" Or strFeChaName(intFeChaCount).GetTypeName = "Chamfer" Then
-                bolBuffer = BolFeatChamferFillet(strFeChaName(intFeChaCount), dblSketchNamePlanePunkte, strSketchName, intFlangeCount, dblBlechDicke, True, Nothing)
+            If feaFeCha(intFeChaCount).GetTypeName2 = "Chamfer" Or feaFeCha(intFeChaCount).GetTypeName = "Chamfer" Then
+                bolBuffer = BolFeatChamferFillet(feaFeCha(intFeChaCount), dblSketchNamePlanePunkte, strSketchName, intFlangeCount, dblBlechDicke, True, Nothing)
                 If bolBuffer = True Then bolStepExportErfolg = True
-                lstNestSw.Items.Add("Fillet/Chamfer:: " & strFeChaName(intFeChaCount).Name & "  bolReturn: " & bolBuffer)
+                lstNestSw.Items.Add("Fillet/Chamfer:: " & feaFeCha(intFeChaCount).Name & "  bolReturn: " & bolBuffer)
                 lstNestSw.Items.Add("---")
                 lstNestSw.SelectedIndex = lstNestSw.Items.Count - 1
             End If
@@ -455,13 +444,13 @@ Partial Public Class FormNest01
         Dim lngDocBuffer As Long
 
         IswModel = swApp.ActivateDoc2(strStepName, False, bolDocBuffer)
-        If IsNothing(IswModel) Then IswModel = swApp.OpenDoc6(strPartName, swDocumentTypes_e.swDocPART, 1, "", bolDocBuffer, lngDocBuffer)
+        If IsNothing(IswModel) Then IswModel = swApp.OpenDoc6(strPartName, swDocumentTypes_e.swDocPART, swOpenDocOptions_e.swOpenDocOptions_Silent, "", bolDocBuffer, lngDocBuffer)
 
 
         ' The saved copy is opened only when the setting is exactly "True".
         If strLogFileNewTeilOpen = "True" Then
             IswModel = swApp.ActivateDoc2(strPartNameLong, False, bolDocBuffer)
-            If IsNothing(IswModel) Then IswModel = swApp.OpenDoc6(strPartNameLong, swDocumentTypes_e.swDocPART, 1, "", bolDocBuffer, lngDocBuffer)
+            If IsNothing(IswModel) Then IswModel = swApp.OpenDoc6(strPartNameLong, swDocumentTypes_e.swDocPART, swOpenDocOptions_e.swOpenDocOptions_Silent, "", bolDocBuffer, lngDocBuffer)
         End If
 
         ' The rebuild applies to whichever document IswModel refers to at this point: the saved
