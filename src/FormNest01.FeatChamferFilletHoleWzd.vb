@@ -30,8 +30,8 @@ Partial Public Class FormNest01
         Dim swFace As IFace2
         Dim swLoop As [Loop]
         Dim vChild As Object = Nothing
-        Dim vChil As Object
-        Dim varComponenten() As Object
+        Dim vChildItem As Object
+        Dim varEdges() As Object
         Dim bolSetModDef As Boolean
         Dim feaNameOriginal As String = feaChamferFillet.Name
 
@@ -74,13 +74,13 @@ Partial Public Class FormNest01
                 'ChamferFace
                 For iEdgi = 0 To lngFaceCnt - 1
                     swFace = vFaces(iEdgi)
-                    varComponenten = swFace.GetEdges
-                    For ii = 0 To varComponenten.GetUpperBound(0)
+                    varEdges = swFace.GetEdges
+                    For ii = 0 To varEdges.GetUpperBound(0)
                         lngFeaCnt = lngFeaCnt + 1
                         ReDim Preserve vChild(lngFeaCnt)
                         If bolNeuFeat = True Then ReDim Preserve bolIsFliped(lngFeaCnt)
-                        vChild(lngFeaCnt) = varComponenten(ii)
-                        swEdge = varComponenten(ii)
+                        vChild(lngFeaCnt) = varEdges(ii)
+                        swEdge = varEdges(ii)
                         If bolNeuFeat = True Then bolIsFliped(lngFeaCnt) = swChFe.GetIsFlipped(swEdge)
 
                     Next
@@ -90,13 +90,13 @@ Partial Public Class FormNest01
                 'ChamferLoop
                 For iEdgi = 0 To lngLoopCount - 1
                     swLoop = vLoops(iEdgi)
-                    varComponenten = swLoop.GetEdges()
-                    For ii = 0 To varComponenten.GetUpperBound(0)
+                    varEdges = swLoop.GetEdges()
+                    For ii = 0 To varEdges.GetUpperBound(0)
                         lngFeaCnt = lngFeaCnt + 1
                         ReDim Preserve vChild(lngFeaCnt)
                         If bolNeuFeat = True Then ReDim Preserve bolIsFliped(lngFeaCnt)
-                        vChild(lngFeaCnt) = varComponenten(ii)
-                        swEdge = varComponenten(ii)
+                        vChild(lngFeaCnt) = varEdges(ii)
+                        swEdge = varEdges(ii)
                         If bolNeuFeat = True Then bolIsFliped(lngFeaCnt) = swChFe.GetIsFlipped(swEdge)
                         lstNestSw.Items.Add("    Fliped           = " & bolIsFliped(lngFeaCnt))
                     Next
@@ -129,11 +129,11 @@ Partial Public Class FormNest01
                 'FilletFace
                 For iEdgi = 0 To lngFaceCnt - 1
                     swFace = vFaces(iEdgi)
-                    varComponenten = swFace.GetEdges
-                    For ii = 0 To varComponenten.GetUpperBound(0)
+                    varEdges = swFace.GetEdges
+                    For ii = 0 To varEdges.GetUpperBound(0)
                         lngEdgeCnt = lngEdgeCnt + 1
                         ReDim Preserve vChild(lngEdgeCnt)
-                        vChild(lngEdgeCnt) = varComponenten(ii)
+                        vChild(lngEdgeCnt) = varEdges(ii)
                     Next ii
                 Next iEdgi
                 ' A fillet has no flip state: bolIsFliped stays False, in step with vChild.
@@ -202,12 +202,12 @@ Partial Public Class FormNest01
             If IsNothing(vChild) = False Then
 
 
-                For Each vChil In vChild
+                For Each vChildItem In vChild
                     intFacesFound = intFacesFound + 1
                     Dim bolEdgeOrient As Boolean = False
                     Dim intFeatMatch As Integer = -1
 
-                    swEdge = vChil
+                    swEdge = vChildItem
 
                     Dim swCurve As Curve = swEdge.GetCurve
 
@@ -234,7 +234,7 @@ Partial Public Class FormNest01
                         Next
 
                         Dim dblEdgeLeng As Double
-                        Dim dblEdgeLengRo As Long
+                        Dim lngEdgeLengRo As Long
 
                         Dim dblParmStartOption As Double
                         Dim dblParEndOption As Double
@@ -247,17 +247,17 @@ Partial Public Class FormNest01
                         ' Rounds to five decimals so that tiny modelling noise still matches the
                         ' sheet thickness, e.g. 0.0019999996 * 100000 = 199.99996, CLng gives 200,
                         ' and 200 / 100000 = 0.002.
-                        dblEdgeLengRo = CLng(dblEdgeLeng * 100000)
-                        dblEdgeLeng = dblEdgeLengRo / 100000
+                        lngEdgeLengRo = CLng(dblEdgeLeng * 100000)
+                        dblEdgeLeng = lngEdgeLengRo / 100000
                         Dim varC As Object = swCurve.LineParams
-                        Dim vangV1 As Long
+                        Dim lngBuffer As Long
                         'Richtung Vektor
-                        vangV1 = varC(3) * 100000
-                        feaWertArr(0) = vangV1 / 100000
-                        vangV1 = varC(4) * 100000
-                        feaWertArr(1) = vangV1 / 100000
-                        vangV1 = varC(5) * 100000
-                        feaWertArr(2) = vangV1 / 100000
+                        lngBuffer = varC(3) * 100000
+                        feaWertArr(0) = lngBuffer / 100000
+                        lngBuffer = varC(4) * 100000
+                        feaWertArr(1) = lngBuffer / 100000
+                        lngBuffer = varC(5) * 100000
+                        feaWertArr(2) = lngBuffer / 100000
                         If intFeatMatch >= 0 Then
                             If dblRefMateVect(0, intFeatMatch) = feaWertArr(0) And dblRefMateVect(1, intFeatMatch) = feaWertArr(1) And dblRefMateVect(2, intFeatMatch) = feaWertArr(2) Then bolEdgeOrient = True
 
@@ -284,7 +284,7 @@ Partial Public Class FormNest01
                     Else
                         BolFeatChamferFillet = True
                     End If
-                Next vChil
+                Next vChildItem
 
             End If
         End If
@@ -396,15 +396,15 @@ Partial Public Class FormNest01
         If strWizHole = "True" Then
 
         End If
-        Dim intLentChi As Integer
-        intLentChi = feaFeat.IGetChildCount()
+        Dim intChildCount As Integer
+        intChildCount = feaFeat.IGetChildCount()
         ' EndConditon Surface=4, ThroughAll=3, Distance=0
         Dim intHoleEndCon As Integer
         intHoleEndCon = swWizHole.EndCondition
 
         Dim dblHoleDiam As Double
         Dim dblHoleDepth As Double
-        If intLentChi > 0 Then
+        If intChildCount > 0 Then
             ' Takes the largest of the three wizard diameters. Child hole features smaller than
             ' this are widened to it before this hole is changed.
             Dim dblVorDia As Double = swWizHole.HoleDiameter
@@ -523,14 +523,14 @@ Partial Public Class FormNest01
     End Function
     Private Sub ChildFeatDell(ByVal swFeatA As IFeature, ByVal dblFeatDiaA As Double)
         Dim strDiaName As String
-        Dim lngKompChild As Integer = swFeatA.IGetChildCount()
+        Dim intChildCount As Integer = swFeatA.IGetChildCount()
 
         Dim varChildFeature As Object = swFeatA.GetChildren
         Dim varChildItem As Object
         Dim swChildFeature As [Feature]
         Dim i As Integer
 
-        For i = 0 To lngKompChild - 1
+        For i = 0 To intChildCount - 1
             swChildFeature = varChildFeature(i)
         Next
 
