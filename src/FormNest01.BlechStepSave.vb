@@ -152,7 +152,7 @@ Partial Public Class FormNest01
         Dim strFlangeName(0) As String
         Dim intFlangeCount As Integer = -1
         Dim intFlangesMax As Integer = -1
-        Dim lngSelManBuffReleFac As Long = 0
+        Dim lngRefEntityTyp As Long = 0
 
         Dim strSketchName(0) As String
         Dim swSketchPlane(0) As Entity
@@ -251,7 +251,7 @@ Partial Public Class FormNest01
                         With swSketch
                             ' A sketch on a model face, or with no reference, gives Nothing and is
                             ' passed over.
-                            swRefPlane = TryCast(.GetReferenceEntity(lngSelManBuffReleFac), RefPlane)
+                            swRefPlane = TryCast(.GetReferenceEntity(lngRefEntityTyp), RefPlane)
 
                             If IsNothing(swRefPlane) Then
                             Else
