@@ -6,9 +6,8 @@ Partial Public Class FormNest01
 
 
     Private Sub BemassungPfeilseiteEinstellen(ArrEnumName As Array, ArrEnumWert As Array, ArrEnumbol As Array)
-        ' Drawings only: ActDocTyp 3 is the drawing document type, and the cast to IDrawingDoc on
-        ' the next line depends on that check.
-        If ActDocTyp <> 3 Then
+        ' Drawings only: the cast to IDrawingDoc on the next line depends on this check.
+        If ActDocTyp <> swDocumentTypes_e.swDocDRAWING Then
             lstNestSw.Items.Add("Nur für SLDDRW !!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!")
             Exit Sub
         End If
@@ -75,7 +74,7 @@ Partial Public Class FormNest01
 
                 For i As Integer = 0 To objSelObj.GetUpperBound(0)
                     lstNestSw.Items.Add(lngSelectedType(i))
-                    If lngSelectedType(i) = 14 Then
+                    If lngSelectedType(i) = swSelectType_e.swSelDIMENSIONS Then
                         intCounter += 1
 
                         ' The name array grows by one for each selected dimension. If no selected
@@ -222,7 +221,7 @@ Partial Public Class FormNest01
     End Sub
 
     Private Sub BemassungPfeileTyp(ArrEnumName As Array, ArrEnumWert As Array, ArrEnumbol As Array)
-        If ActDocTyp <> 3 Then
+        If ActDocTyp <> swDocumentTypes_e.swDocDRAWING Then
             lstNestSw.Items.Add("Nur für SLDDRW !!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!")
             Exit Sub
         End If
@@ -258,7 +257,7 @@ Partial Public Class FormNest01
 
                     For i As Integer = 0 To objSelObj.GetUpperBound(0)
                         lstNestSw.Items.Add(lngSelectedType(i))
-                        If lngSelectedType(i) = 14 Then
+                        If lngSelectedType(i) = swSelectType_e.swSelDIMENSIONS Then
                             ' Selected dimensions are changed directly through the selection
                             ' objects, so no sheet or view has to be activated.
                             Dim DispDimen As IDisplayDimension = objSelObj(i)
@@ -300,7 +299,7 @@ Partial Public Class FormNest01
         End Try
     End Sub
     Private Sub BemassungText(ArrEnumName As Array, ArrEnumWert As Array, ArrEnumbol As Array)
-        If ActDocTyp <> 3 Then
+        If ActDocTyp <> swDocumentTypes_e.swDocDRAWING Then
             lstNestSw.Items.Add("Nur für SLDDRW !!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!")
             Exit Sub
         End If
@@ -332,7 +331,7 @@ Partial Public Class FormNest01
 
                     For i As Integer = 0 To objSelObj.GetUpperBound(0)
                         lstNestSw.Items.Add(lngSelectedType(i))
-                        If lngSelectedType(i) = 14 Then
+                        If lngSelectedType(i) = swSelectType_e.swSelDIMENSIONS Then
                             Dim DispDimen As IDisplayDimension = objSelObj(i)
                             lstNestSw.Items.Add(" DispDim.GetNameForSelection:   " & DispDimen.GetNameForSelection)
                             If Not IsNothing(DispDimen) Then
@@ -394,7 +393,7 @@ Partial Public Class FormNest01
         End Try
     End Sub
     Private Sub BemassungTextZentrieren(ArrEnumName As Array, ArrEnumWert As Array, ArrEnumbol As Array)
-        If ActDocTyp <> 3 Then
+        If ActDocTyp <> swDocumentTypes_e.swDocDRAWING Then
             lstNestSw.Items.Add("Nur für SLDDRW !!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!")
             Exit Sub
         End If
@@ -425,7 +424,7 @@ Partial Public Class FormNest01
 
                     For i As Integer = 0 To objSelObj.GetUpperBound(0)
                         lstNestSw.Items.Add(lngSelectedType(i))
-                        If lngSelectedType(i) = 14 Then
+                        If lngSelectedType(i) = swSelectType_e.swSelDIMENSIONS Then
                             Dim DispDimen As IDisplayDimension = objSelObj(i)
                             lstNestSw.Items.Add(" DispDim.GetNameForSelection:   " & DispDimen.GetNameForSelection)
                             DispDimen.CenterText = bolCenteret

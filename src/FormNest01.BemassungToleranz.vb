@@ -37,7 +37,7 @@ Partial Public Class FormNest01
                                        ByVal ArrEnumbol As System.Array)
         '-------------------------------------------------------------------------   bemassung Toleranz
 
-        If Not ActDocTyp = 3 Then
+        If Not ActDocTyp = swDocumentTypes_e.swDocDRAWING Then
             lstNestSw.Items.Add("Nur für SLDDRW !!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!")
             Exit Sub
         End If
@@ -108,7 +108,7 @@ Partial Public Class FormNest01
                         lstNestSw.Items.Add(lngSelectedType(j))
                         ' Only entries of selection type 14 are cast to a display dimension. Other
                         ' selections are listed by type but left unchanged.
-                        If lngSelectedType(j) = 14 Then
+                        If lngSelectedType(j) = swSelectType_e.swSelDIMENSIONS Then
                             Dim icArrDispDimVert As IDisplayDimension
                             icArrDispDimVert = objSelObj(j)
                             lstNestSw.Items.Add(" DispDim.GetNameForSelection:   " & icArrDispDimVert.GetNameForSelection())
@@ -368,7 +368,7 @@ Partial Public Class FormNest01
                                       ByVal ArrEnumWert As System.Array,
                                       ByVal ArrEnumbol As System.Array)
         '-------------------------------------------  List Views
-        If Not ActDocTyp = 3 Then
+        If Not ActDocTyp = swDocumentTypes_e.swDocDRAWING Then
             lstNestSw.Items.Add("Nur für SLDDRW !!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!")
             Exit Sub
         End If

@@ -5,8 +5,8 @@ Partial Public Class FormNest01
     Inherits System.Windows.Forms.Form
 
     Private Sub AnsichteAnStueckliste(ArrEnumName As Array, ArrEnumWert As Array, ArrEnumbol As Array)
-        ' 3 is the drawing document type, and the cast to IDrawingDoc below depends on it.
-        If ActDocTyp <> 3 Then
+        ' Drawings only: the cast to IDrawingDoc below depends on this check.
+        If ActDocTyp <> swDocumentTypes_e.swDocDRAWING Then
             lstNestSw.Items.Add("Nur für SLDDRW !!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!")
             Exit Sub
         End If
@@ -426,12 +426,11 @@ Partial Public Class FormNest01
             If strÖffnen = "True" Then
                 Dim myModelDoc As Object
                 ' ActivateDoc returns Nothing when the document isn't open, for example after the
-                ' close above. The document is then reopened from the stored path, and 1 is the
-                ' silent open option.
+                ' close above. The document is then reopened silently from the stored path.
                 myModelDoc = swApp.ActivateDoc(ActDocName)
 
                 If IsNothing(myModelDoc) Then
-                    IswModel = swApp.OpenDoc6(SSPfad, ActDocTyp, 1, "", sgErrors, sgWarnings)
+                    IswModel = swApp.OpenDoc6(SSPfad, ActDocTyp, swOpenDocOptions_e.swOpenDocOptions_Silent, "", sgErrors, sgWarnings)
                 Else
                     IswModel = myModelDoc
                 End If

@@ -82,9 +82,8 @@ Partial Public Class FormNest01
         Try
             Dim ModType As Integer
             ModType = IswModel.GetType
-            ' In swDocumentTypes_e, 1 is a part and 2 an assembly. Drawings and anything else end
-            ' here.
-            If ModType <> 1 And ModType <> 2 Then
+            ' Only parts and assemblies go on. Drawings and anything else end here.
+            If ModType <> swDocumentTypes_e.swDocPART And ModType <> swDocumentTypes_e.swDocASSEMBLY Then
                 lstNestSw.Items.Add("Nicht für .SLDDRW!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!! ")
                 lstNestSw.Items.Add("  ")
                 Exit Sub
@@ -125,11 +124,11 @@ Partial Public Class FormNest01
                     bolBoxExist = True
                     BgBeAusFea = InitialFeature
                 End If
-                If ModType = 1 Then
+                If ModType = swDocumentTypes_e.swDocPART Then
                     If strFeatureType = "SMBaseFlange" Then bolBlechExist = True
                     If strFeatureType = "EdgeFlange" Then bolBlBigExist = True
                 End If
-                If ModType = 2 Then
+                If ModType = swDocumentTypes_e.swDocASSEMBLY Then
                     If strFeatureType = "HoleWzd" Or strFeatureType = "HoleSeries" Or strFeatureType = "SketchHole" Or strFeatureType = "Cut" Then bolBgBeExist = True
                     If strFeatureType = "Fillet" Or strFeatureType = "Chamfer" Or strFeatureType = "SweepCut" Then bolBgBeExist = True
                 End If
@@ -264,9 +263,9 @@ Partial Public Class FormNest01
             ' The order of these lines matters. Flags set later override earlier ones. A part ends
             ' as FT or BT and an assembly as BG or BgBe, because each flag is only set for its own
             ' model type.
-            If ModType = 2 Then strVorl = "BG"
+            If ModType = swDocumentTypes_e.swDocASSEMBLY Then strVorl = "BG"
             If bolBgBeExist Then strVorl = "BgBe"
-            If ModType = 1 Then strVorl = "FT"
+            If ModType = swDocumentTypes_e.swDocPART Then strVorl = "FT"
             If bolBlechExist Then strVorl = "BT"
 
             Dim strVorlDateiName As String = strVorlBg
