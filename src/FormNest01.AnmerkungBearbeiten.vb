@@ -291,8 +291,8 @@ Partial Public Class FormNest01
                 If ArrEnumName(J) = "LinieTyp" Then LinieStyleName = ArrEnumWert(J)
             Next
 
-            Dim Linietstiel As Integer = CInt(LinieTangenzial)
-            Dim Linietstiel2 As Integer = CInt(LinieStyleName)
+            Dim intKantenTyp As Integer = CInt(LinieTangenzial)
+            Dim intLinieTyp As Integer = CInt(LinieStyleName)
             Dim swActView As IView
 
             Select Case strBereichPub
@@ -308,8 +308,8 @@ Partial Public Class FormNest01
 
                             ' This is a document-level preference, not a per-view one. It is
                             ' written again for every view, always with the same value.
-                            bRet = IswModel.Extension.SetUserPreferenceInteger(70, swUserPreferenceOption_e.swDetailingNoOptionSpecified, Linietstiel2)
-                            swActView.SetDisplayTangentEdges2(Linietstiel)
+                            bRet = IswModel.Extension.SetUserPreferenceInteger(70, swUserPreferenceOption_e.swDetailingNoOptionSpecified, intLinieTyp)
+                            swActView.SetDisplayTangentEdges2(intKantenTyp)
                         End If
                     Next
 
@@ -324,8 +324,8 @@ Partial Public Class FormNest01
                             swActView = IswDrawing.ActiveDrawingView
                             lstNestSw.Items.Add(" ActView.GetName2:   " & swActView.GetName2)
 
-                            bRet = IswModel.Extension.SetUserPreferenceInteger(70, swUserPreferenceOption_e.swDetailingNoOptionSpecified, Linietstiel2)
-                            swActView.SetDisplayTangentEdges2(Linietstiel)
+                            bRet = IswModel.Extension.SetUserPreferenceInteger(70, swUserPreferenceOption_e.swDetailingNoOptionSpecified, intLinieTyp)
+                            swActView.SetDisplayTangentEdges2(intKantenTyp)
                         Else
                             lstNestSw.Items.Add(ArrViews(J).GetName2 & "  ist nicht activieret!!!")
                         End If
