@@ -99,8 +99,8 @@ Partial Public Class FormNest01
                 If IswDrawing.ActivateView(ArrViews(i).GetName2) Then
 
                     Dim swview As IView = IswDrawing.ActiveDrawingView
-                    Dim swVorlage As ISheet = swview.Sheet
-                    Dim oObjects As Object = swVorlage.GetProperties2
+                    Dim swSheet As ISheet = swview.Sheet
+                    Dim oObjects As Object = swSheet.GetProperties2
                     Dim Blattstyp As Integer = oObjects(0)
                     Dim A As Double = 0
                     ' The first sheet property selects which adjustment applies. Codes 11 down to
@@ -119,7 +119,7 @@ Partial Public Class FormNest01
                     A = doubScale * 1400 * (1.0 + A / 1000)
 
 
-                    Dim doubSca1 As Double = swview.ScaleDecimal
+                    Dim doubViewScale As Double = swview.ScaleDecimal
                     lstNestSw.Items.Add("ArrViews(i).GetName2" & ArrViews(i).GetName2)
                     Dim ArrDispDim As Object = swview.GetDisplayDimensions()
                     If Not IsNothing(ArrDispDim) Then
@@ -142,12 +142,12 @@ Partial Public Class FormNest01
                                                 If strPfeilSeit = "3" Then DispDimen.ArrowSide = 3
                                                 If strPfeilSeit = "5" Then
 
-                                                    Dim DimDispDime As IDimension = DispDimen.GetDimension2(0)
+                                                    Dim iDimension As IDimension = DispDimen.GetDimension2(0)
                                                     lstNestSw.Items.Add("intDispDimTyp: " & intDispDimTyp)
                                                     ' The dimension value times the view scale is
                                                     ' compared against the sheet threshold A. Values
                                                     ' below it put the arrows on side 1.
-                                                    Dim doubDispSizePrintAbstand As Double = DimDispDime.Value * doubSca1
+                                                    Dim doubDispSizePrintAbstand As Double = iDimension.Value * doubViewScale
 
                                                     ' In this branch a dimension whose Type2 is not 2 is
                                                     ' forced to ArrowSide 0. The all-views branch below
@@ -175,8 +175,8 @@ Partial Public Class FormNest01
                                     If strPfeilSeit = "3" Then DispDimen.ArrowSide = 3
                                     If strPfeilSeit = "5" Then
 
-                                        Dim DimDispDime As IDimension = DispDimen.GetDimension2(0)
-                                        Dim doubDispSizePrintAbstand As Double = DimDispDime.Value * doubSca1
+                                        Dim iDimension As IDimension = DispDimen.GetDimension2(0)
+                                        Dim doubDispSizePrintAbstand As Double = iDimension.Value * doubViewScale
                                         lstNestSw.Items.Add("intDispDimTyp: " & intDispDimTyp)
                                         If intDispDimTyp = 2 Then
 
@@ -304,7 +304,7 @@ Partial Public Class FormNest01
             Exit Sub
         End If
         IswDrawing = IswModel
-        Dim strBereich As String = ""
+        Dim strNurText As String = ""
         Dim strPrefix As String = ""
         Dim strSuffix As String = ""
         Dim strText1 As String = ""
@@ -317,7 +317,7 @@ Partial Public Class FormNest01
 
             For i As Integer = 0 To ArrEnumName.GetUpperBound(0)
                 ' Anzeige Nurtext Auswert.
-                If ArrEnumName(i) = "Nur Text" Then strBereich = ArrEnumWert(i)
+                If ArrEnumName(i) = "Nur Text" Then strNurText = ArrEnumWert(i)
                 If ArrEnumName(i) = "Prefix" Then strPrefix = ArrEnumWert(i)
                 If ArrEnumName(i) = "Suffix" Then strSuffix = ArrEnumWert(i)
                 If ArrEnumName(i) = "Text oben" Then strText1 = ArrEnumWert(i)
@@ -339,7 +339,7 @@ Partial Public Class FormNest01
                                 ' from ArrEnumName leaves its variable at "", which is not "0~0",
                                 ' so that text is overwritten with an empty string. The same holds
                                 ' in the all-views branch below.
-                                If strBereich <> "0~0" Then DispDimen.SetText(0, strBereich)
+                                If strNurText <> "0~0" Then DispDimen.SetText(0, strNurText)
                                 If strPrefix <> "0~0" Then DispDimen.SetText(1, strPrefix)
                                 If strSuffix <> "0~0" Then DispDimen.SetText(2, strSuffix)
                                 If strText1 <> "0~0" Then DispDimen.SetText(3, strText1)
@@ -363,7 +363,7 @@ Partial Public Class FormNest01
                                 For ii As Integer = 0 To UBound(ArrDispDim)
                                     Dim DispDimen As IDisplayDimension = ArrDispDim(ii)
                                     If Not IsNothing(DispDimen) Then
-                                        If strBereich <> "0~0" Then DispDimen.SetText(0, strBereich)
+                                        If strNurText <> "0~0" Then DispDimen.SetText(0, strNurText)
                                         If strPrefix <> "0~0" Then DispDimen.SetText(1, strPrefix)
                                         If strSuffix <> "0~0" Then DispDimen.SetText(2, strSuffix)
                                         If strText1 <> "0~0" Then DispDimen.SetText(3, strText1)
