@@ -109,13 +109,13 @@ Partial Public Class FormNest01
                         ' Only entries of selection type 14 are cast to a display dimension. Other
                         ' selections are listed by type but left unchanged.
                         If lngSelectedType(j) = swSelectType_e.swSelDIMENSIONS Then
-                            Dim icArrDispDimVert As IDisplayDimension
-                            icArrDispDimVert = objSelObj(j)
-                            lstNestSw.Items.Add(" DispDim.GetNameForSelection:   " & icArrDispDimVert.GetNameForSelection())
+                            Dim swDispDim As IDisplayDimension
+                            swDispDim = objSelObj(j)
+                            lstNestSw.Items.Add(" DispDim.GetNameForSelection:   " & swDispDim.GetNameForSelection())
 
                             ' Only the first dimension of the display dimension receives the
                             ' tolerance.
-                            Dim iDimension As IDimension = icArrDispDimVert.GetDimension2(0)
+                            Dim iDimension As IDimension = swDispDim.GetDimension2(0)
                             Dim iToleranz As IDimensionTolerance
                             iToleranz = iDimension.Tolerance
                             ' The tolerance type is always assigned first, before any values or
@@ -193,16 +193,16 @@ Partial Public Class FormNest01
                         If IswDrawing.ActivateView(ArrViews(ii).GetName2) Then
                             Dim iswView As IView
                             iswView = IswDrawing.ActiveDrawingView
-                            Dim iVarArr As Object
-                            iVarArr = iswView.GetDisplayDimensions()
+                            Dim ArrDispDim As Object
+                            ArrDispDim = iswView.GetDisplayDimensions()
 
                             ' A view without dimensions returns Nothing here and is skipped.
-                            If Not IsNothing(iVarArr) Then
-                                For k = 0 To UBound(iVarArr)
-                                    Dim icArrDispDimVert As IDisplayDimension
-                                    icArrDispDimVert = iVarArr(k)
+                            If Not IsNothing(ArrDispDim) Then
+                                For k = 0 To UBound(ArrDispDim)
+                                    Dim swDispDim As IDisplayDimension
+                                    swDispDim = ArrDispDim(k)
 
-                                    Dim iDimension As IDimension = icArrDispDimVert.GetDimension2(0)
+                                    Dim iDimension As IDimension = swDispDim.GetDimension2(0)
                                     Dim iToleranz As IDimensionTolerance
                                     iToleranz = iDimension.Tolerance
                                     iToleranz.Type = lngToleranzTyp
@@ -318,20 +318,20 @@ Partial Public Class FormNest01
                                       ByVal ArrEnumWert As System.Array,
                                       ByVal ArrEnumbol As System.Array)
 
-        Dim bench As Long
+        Dim lngToggle As Long
         Dim bolMode As Boolean = False
         Dim setok As Boolean
 
         Try
-            bench = 198
+            lngToggle = 198
             ' Toggle 198 is switched off before the per-entry toggles below are applied.
-            IswModel.SetUserPreferenceToggle(bench, bolMode)
+            IswModel.SetUserPreferenceToggle(lngToggle, bolMode)
 
             For i = 0 To ArrEnumName.GetUpperBound(0)
 
                 ' ArrEnumbol holds the toggle id for each entry, at the same index as its value in
                 ' ArrEnumWert.
-                bench = ArrEnumbol(i)
+                lngToggle = ArrEnumbol(i)
                 ' A value other than "True" or "False" keeps bolMode from the previous entry.
                 If ArrEnumWert(i) = "True" Then
                     bolMode = True
@@ -345,7 +345,7 @@ Partial Public Class FormNest01
                     ' "0~0" means leave this toggle unchanged.
                     setok = True
                     If Not ArrEnumWert(i) = "0~0" Then
-                        setok = IswModel.SetUserPreferenceToggle(bench, bolMode)
+                        setok = IswModel.SetUserPreferenceToggle(lngToggle, bolMode)
                     End If
                 Catch ex As Exception
                     setok = False
@@ -354,7 +354,7 @@ Partial Public Class FormNest01
                 ' and toggle id.
                 If setok = False Then
 
-                    lstNestSw.Items.Add("SetDisplay: " & ArrEnumWert(i) & "  " & bolMode & "  " & bench & "    ----------------------- ")
+                    lstNestSw.Items.Add("SetDisplay: " & ArrEnumWert(i) & "  " & bolMode & "  " & lngToggle & "    ----------------------- ")
                 End If
             Next
             IswModel.EditRebuild3()
@@ -397,15 +397,15 @@ Partial Public Class FormNest01
             ' Each field is right-aligned in 40 characters after four spaces. For example, a sheet
             ' name of 6 characters gets 38 spaces in front, and a full row of 8 fields is 352
             ' characters.
-            Dim par1 As String = "    {0,40}"
+            Dim strFormat As String = "    {0,40}"
 
-            Dim limit As Integer
+            Dim iView As Integer
             ' The views are listed in ArrViews order, and each view is looked up on its sheet from
             ' strBlatt.
-            For limit = 0 To ArrViews.GetUpperBound(0)
+            For iView = 0 To ArrViews.GetUpperBound(0)
 
-                IswDrawing.ActivateSheet(strBlatt(limit))
-                If IswDrawing.ActivateView(ArrViews(limit).GetName2) Then
+                IswDrawing.ActivateSheet(strBlatt(iView))
+                If IswDrawing.ActivateView(ArrViews(iView).GetName2) Then
 
                     swView = IswDrawing.ActiveDrawingView
                     '===============================================================================================================================
@@ -427,24 +427,24 @@ Partial Public Class FormNest01
                             conf = swConf.Name & " (saved)"
                         End If
 
-                        Dim cf As String = "  -  "
+                        Dim bomName As String = "  -  "
                         ' The BOM name is shown only when the view is kept linked to a BOM.
                         ' Otherwise the column shows a dash.
                         If swView.GetKeepLinkedToBOM Then
-                            cf = swView.GetKeepLinkedToBOMName
+                            bomName = swView.GetKeepLinkedToBOMName
                         End If
 
-                        Dim dsp As String = "  -  "
-                        dsp = swView.ReferencedConfiguration & " (in View)"
+                        Dim viewConf As String = "  -  "
+                        viewConf = swView.ReferencedConfiguration & " (in View)"
 
-                        strZeilen(numViews) = String.Format(par1, swSheet.GetName) _
-                            & String.Format(par1, swView.GetName2) _
-                            & String.Format(par1, cf) _
-                            & String.Format(par1, If(IsNothing(swModelDoc), "-x-", swModelDoc.GetTitle)) _
-                            & String.Format(par1, conf) _
-                            & String.Format(par1, swView.DisplayState) _
-                            & String.Format(par1, swView.GetOrientationName) _
-                            & String.Format(par1, dsp)
+                        strZeilen(numViews) = String.Format(strFormat, swSheet.GetName) _
+                            & String.Format(strFormat, swView.GetName2) _
+                            & String.Format(strFormat, bomName) _
+                            & String.Format(strFormat, If(IsNothing(swModelDoc), "-x-", swModelDoc.GetTitle)) _
+                            & String.Format(strFormat, conf) _
+                            & String.Format(strFormat, swView.DisplayState) _
+                            & String.Format(strFormat, swView.GetOrientationName) _
+                            & String.Format(strFormat, viewConf)
                     End If
                     '=========================================================================================================================
                 End If
