@@ -179,9 +179,9 @@ Partial Public Class FormNest01
 
             Dim i2 As Integer = 0
 
-            Dim VieEnumName As Object = iSheet.GetViews
-            Dim arrViewsName(0) As String
-            Dim arrDimensionsFromView(1) As Double
+            Dim varSheetViews As Object = iSheet.GetViews
+            Dim arrDispDimName(0) As String
+            Dim arrViewPosition(1) As Double
             Dim arrArrowSide(0) As Integer
             Dim arrScaleRatio(1) As Double
             Dim strUniqueName(0) As String
@@ -196,8 +196,8 @@ Partial Public Class FormNest01
             ' fractions of the old size. They are captured for each view setting that the
             ' "Blatt" branch below acts on.
             If strAnsichtmassAnpassen = "True" Or strAnsichtmassAnpassen = "Vergr" Or strAnsichtmassAnpassen = "Verkl" Or strAnsichtmassAnpassen = "False" Then
-                If Not IsNothing(VieEnumName) Then
-                    For Each objView As Object In VieEnumName
+                If Not IsNothing(varSheetViews) Then
+                    For Each objView As Object In varSheetViews
                         Dim iView As SolidWorks.Interop.sldworks.IView = CType(objView, SolidWorks.Interop.sldworks.IView)
                         If iView.GetVisible = True Then
                             ' i counts only visible views, so every captured array shares the same
@@ -214,11 +214,11 @@ Partial Public Class FormNest01
                             scaleDecimal = iView.ScaleDecimal
                             arrScaleRatioX(i) = arrScaleRatio(0)
                             arrScaleRatioY(i) = arrScaleRatio(1)
-                            arrDimensionsFromView = iView.Position
+                            arrViewPosition = iView.Position
                             ' Example: X = 0.21 on a 0.42 wide sheet is stored as 0.5. Double
                             ' division by a zero width gives infinity or NaN rather than throwing.
-                            arrPosticionX(i) = arrDimensionsFromView(0) / dblWidthAlt
-                            arrPosticionY(i) = arrDimensionsFromView(1) / dblHeightAlt
+                            arrPosticionX(i) = arrViewPosition(0) / dblWidthAlt
+                            arrPosticionY(i) = arrViewPosition(1) / dblHeightAlt
 
                             Dim vDispDimsView As Object
                             vDispDimsView = iView.GetDisplayDimensions()
@@ -227,9 +227,9 @@ Partial Public Class FormNest01
                                 For ii = 0 To UBound(vDispDimsView)
                                     Dim swDispDim As SolidWorks.Interop.sldworks.DisplayDimension
                                     swDispDim = vDispDimsView(ii)
-                                    ReDim Preserve arrViewsName(i2)
+                                    ReDim Preserve arrDispDimName(i2)
                                     ReDim Preserve arrArrowSide(i2)
-                                    arrViewsName(i2) = swDispDim.GetNameForSelection
+                                    arrDispDimName(i2) = swDispDim.GetNameForSelection
                                     arrArrowSide(i2) = swDispDim.ArrowSide
                                     i2 = i2 + 1
                                 Next
@@ -376,8 +376,8 @@ Partial Public Class FormNest01
                     Next
 
                 Case "Blatt"
-                    If Not IsNothing(VieEnumName) Then
-                        For Each objView As Object In VieEnumName
+                    If Not IsNothing(varSheetViews) Then
+                        For Each objView As Object In varSheetViews
                             Dim iView As SolidWorks.Interop.sldworks.IView = CType(objView, SolidWorks.Interop.sldworks.IView)
                             ' A view is changed only if it was captured above. That means it was
                             ' visible and "Ansichtmaßstab anpassen" was "True", "Vergr", "Verkl" or
@@ -416,9 +416,9 @@ Partial Public Class FormNest01
 
                                     ' The fraction is mapped onto the new size. Example: 0.5 on a
                                     ' 0.297 wide sheet becomes 0.1485.
-                                    arrDimensionsFromView(0) = arrPosticionX(z) * dblWidthAlt
-                                    arrDimensionsFromView(1) = arrPosticionY(z) * dblHeightAlt
-                                    iView.Position = arrDimensionsFromView
+                                    arrViewPosition(0) = arrPosticionX(z) * dblWidthAlt
+                                    arrViewPosition(1) = arrPosticionY(z) * dblHeightAlt
+                                    iView.Position = arrViewPosition
 
                                 End If
                             Next
