@@ -187,11 +187,11 @@ Partial Public Class FormNest01
             Dim pbAllViews As Boolean = True
             If AllViews = "False" Then pbAllViews = False
             If AllViews = "True" Then pbAllViews = True
-            Dim pbViewSpecific As Boolean
+            Dim pbAllSheets As Boolean
             ' "Dokument" visits every sheet in the linking loop below. "Blatt" or any other value
             ' visits only the current sheet.
-            If ActSheetDoc = "Blatt" Then pbViewSpecific = False
-            If ActSheetDoc = "Dokument" Then pbViewSpecific = True
+            If ActSheetDoc = "Blatt" Then pbAllSheets = False
+            If ActSheetDoc = "Dokument" Then pbAllSheets = True
 
             Dim eigSheet As SolidWorks.Interop.sldworks.ISheet = IswDrawing.GetCurrentSheet
             ' Kept so the original sheet can be reactivated after other sheets are visited.
@@ -242,7 +242,7 @@ Partial Public Class FormNest01
 
             Dim ncModName As String
             Dim ncModConfig As String
-            Dim neBoms() As Double
+            Dim arrAnchorPos() As Double
 
             ncModName = swView.GetReferencedModelName
             ncModConfig = swView.ReferencedConfiguration
@@ -262,9 +262,9 @@ Partial Public Class FormNest01
 
             ' Default anchor position, 0.01 in from the sheet's maximum X and Y. For example, a
             ' 0.42 x 0.297 sheet gives (0.41, 0.287).
-            ReDim neBoms(1)
-            neBoms(0) = swWidth - 0.01
-            neBoms(1) = swHeight - 0.01
+            ReDim arrAnchorPos(1)
+            arrAnchorPos(0) = swWidth - 0.01
+            arrAnchorPos(1) = swHeight - 0.01
 
             '' Berechnung AnchorX  und AnchorY
             If InStr(AnchorX, "÷") > 0 Or InStr(AnchorY, "÷") > 0 Then
@@ -361,9 +361,9 @@ Partial Public Class FormNest01
                     MessageBox.Show("AnchorX 2 stimmt nicht!!!   " & vbCrLf & ex.Message)
                     AnchorX2 = 0.0
                 End Try
-                If Operator_X = "-" Then neBoms(0) = AnchorX1 - AnchorX2
-                If Operator_X = "+" Then neBoms(0) = AnchorX1 + AnchorX2
-                If Operator_X = "*" Then neBoms(0) = AnchorX1 * AnchorX2
+                If Operator_X = "-" Then arrAnchorPos(0) = AnchorX1 - AnchorX2
+                If Operator_X = "+" Then arrAnchorPos(0) = AnchorX1 + AnchorX2
+                If Operator_X = "*" Then arrAnchorPos(0) = AnchorX1 * AnchorX2
 
 
                 ArrParameterY = Split(AnchorY, Operator_Y)
@@ -384,9 +384,9 @@ Partial Public Class FormNest01
                     MessageBox.Show("AnchorY 2 stimmt nicht!!!   " & vbCrLf & ex.Message)
                     AnchorY2 = 0.0
                 End Try
-                If Operator_Y = "-" Then neBoms(1) = AnchorY1 - AnchorY2
-                If Operator_Y = "+" Then neBoms(1) = AnchorY1 + AnchorY2
-                If Operator_Y = "*" Then neBoms(1) = AnchorY1 * AnchorY2
+                If Operator_Y = "-" Then arrAnchorPos(1) = AnchorY1 - AnchorY2
+                If Operator_Y = "+" Then arrAnchorPos(1) = AnchorY1 + AnchorY2
+                If Operator_Y = "*" Then arrAnchorPos(1) = AnchorY1 * AnchorY2
             End If
 
             Dim ActSTListeName As String
@@ -440,8 +440,8 @@ Partial Public Class FormNest01
                 CType(TableAnnotation, Object).AnchorType = lAnchorType
                 CType(TableAnnotation, Object).Anchored = True
                 ' This position belongs to the sheet's BOM anchor, not to the table. It uses
-                ' neBoms, which holds the defaults unless both anchor expressions were valid.
-                mBomTableAnchor.Position = neBoms
+                ' arrAnchorPos, which holds the defaults unless both anchor expressions were valid.
+                mBomTableAnchor.Position = arrAnchorPos
             End If
 
 
@@ -450,7 +450,7 @@ Partial Public Class FormNest01
 
             For I As Integer = 0 To vSheetNames.GetUpperBound(0)
 
-                If pbViewSpecific = True Or vSheetNames(I) = eigSheetName Then
+                If pbAllSheets = True Or vSheetNames(I) = eigSheetName Then
                     lstNestSw.Items.Add("  SheetName[" & CStr(I) & "] = " & vSheetNames(I))
                     ' Each sheet is activated, because GetCurrentSheet below reads the active
                     ' sheet.
