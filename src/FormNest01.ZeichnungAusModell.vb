@@ -15,7 +15,7 @@ Partial Public Class FormNest01
     ''' box sketch in the configurations.
     ''' </summary>
     Private Sub ZeichnungAusModell(ArrEnumName As Array, ArrEnumWert As Array, ArrEnumbol As Array)
-        Dim bolRahmenSketchDelete As String = ""
+        Dim strRahmenSketchDelete As String = ""
         Dim strErsteAnsicht As String = ""
         Dim strVorlTe As String = ""
         Dim strVorlBe As String = ""
@@ -33,7 +33,7 @@ Partial Public Class FormNest01
         ' Options come as parallel name/value arrays. Names not present leave their variable
         ' empty. If a name appears twice, the last value wins.
         For i As Integer = 0 To ArrEnumName.GetUpperBound(0)
-            If ArrEnumName(i) = "Begrenzungsrahmen löschen" Then bolRahmenSketchDelete = ArrEnumWert(i)
+            If ArrEnumName(i) = "Begrenzungsrahmen löschen" Then strRahmenSketchDelete = ArrEnumWert(i)
             If ArrEnumName(i) = "Bigebeschreibung hiden" Then strBigeBeHide = ArrEnumWert(i)
             If ArrEnumName(i) = "Mittelkreuze löschen" Then strMittelKreuDelete = ArrEnumWert(i)
             If ArrEnumName(i) = "Erste Ansicht" Then strErsteAnsicht = ArrEnumWert(i)
@@ -49,7 +49,7 @@ Partial Public Class FormNest01
         End If
 
         lstNestSw.Items.Add("Zeichnung Erstellen: ")
-        lstNestSw.Items.Add("Begrenzungsrahmen löschen: " & bolRahmenSketchDelete)
+        lstNestSw.Items.Add("Begrenzungsrahmen löschen: " & strRahmenSketchDelete)
         lstNestSw.Items.Add("Bigebeschreibung hiden: " & strBigeBeHide)
         lstNestSw.Items.Add("Mittelkreuze löschen: " & strMittelKreuDelete)
         lstNestSw.Items.Add("Erste Ansicht: " & strErsteAnsicht)
@@ -386,10 +386,10 @@ Partial Public Class FormNest01
             Dim Outline As Object
             Dim Pos As Object
             Dim dblPosX() As Double
-            Dim dblY1() As Double
-            Dim dblax() As Double
-            Dim dbltx() As Double
-            Dim bol1 As Boolean
+            Dim dblPosY() As Double
+            Dim dblViewWidth() As Double
+            Dim dblViewHeight() As Double
+            Dim bSelected As Boolean
             Dim myCenterMark As SolidWorks.Interop.sldworks.ICenterMark
             Dim myAnnotation As SolidWorks.Interop.sldworks.IAnnotation
             Dim drwView As SolidWorks.Interop.sldworks.IView = IswDrawing.DropDrawingViewFromPalette2(strPalName, dblX, dblY, dblZ)
@@ -398,24 +398,24 @@ Partial Public Class FormNest01
             drwView.UseSheetScale = 1
             If bolBgLange = True Then drwView.Angle = dblRotateAng
 
-            ReDim dblPosX(2), dblY1(2), dblax(2), dbltx(2)
+            ReDim dblPosX(2), dblPosY(2), dblViewWidth(2), dblViewHeight(2)
 
             ' Outline width and height are kept per view, so the views can be laid out evenly once
             ' all of them exist.
             Outline = drwView.GetOutline
             Pos = drwView.Position
             dblPosX(0) = Pos(0)
-            dblY1(0) = Pos(1)
-            dblax(0) = Outline(2) - Outline(0)
-            dbltx(0) = Outline(3) - Outline(1)
+            dblPosY(0) = Pos(1)
+            dblViewWidth(0) = Outline(2) - Outline(0)
+            dblViewHeight(0) = Outline(3) - Outline(1)
 
-            ' The first Select3 call, with bol1 False, replaces the selection. Later calls append,
+            ' The first Select3 call, with bSelected False, replaces the selection. Later calls append,
             ' so EditDelete removes all of this view's center marks at once.
-            bol1 = False
+            bSelected = False
             myCenterMark = drwView.GetFirstCenterMark
             Do Until myCenterMark Is Nothing
                 myAnnotation = myCenterMark.GetAnnotation()
-                If myAnnotation.Select3(bol1, SelData) Then bol1 = True
+                If myAnnotation.Select3(bSelected, SelData) Then bSelected = True
                 myCenterMark = myCenterMark.GetNext
             Loop
             drawDoc.EditDelete()
@@ -445,14 +445,14 @@ Partial Public Class FormNest01
             Outline = drwView.GetOutline
             Pos = drwView.Position
             dblPosX(1) = Pos(0)
-            dblY1(1) = Pos(1)
-            dblax(1) = Outline(2) - Outline(0)
-            dbltx(1) = Outline(3) - Outline(1)
-            bol1 = False
+            dblPosY(1) = Pos(1)
+            dblViewWidth(1) = Outline(2) - Outline(0)
+            dblViewHeight(1) = Outline(3) - Outline(1)
+            bSelected = False
             myCenterMark = drwView.GetFirstCenterMark
             Do Until myCenterMark Is Nothing
                 myAnnotation = myCenterMark.GetAnnotation()
-                If myAnnotation.Select3(bol1, SelData) Then bol1 = True
+                If myAnnotation.Select3(bSelected, SelData) Then bSelected = True
                 myCenterMark = myCenterMark.GetNext
             Loop
             drawDoc.EditDelete()
@@ -480,14 +480,14 @@ Partial Public Class FormNest01
             Outline = drwView.GetOutline
             Pos = drwView.Position
             dblPosX(2) = Pos(0)
-            dblY1(2) = Pos(1)
-            dblax(2) = Outline(2) - Outline(0)
-            dbltx(2) = Outline(3) - Outline(1)
-            bol1 = False
+            dblPosY(2) = Pos(1)
+            dblViewWidth(2) = Outline(2) - Outline(0)
+            dblViewHeight(2) = Outline(3) - Outline(1)
+            bSelected = False
             myCenterMark = drwView.GetFirstCenterMark
             Do Until myCenterMark Is Nothing
                 myAnnotation = myCenterMark.GetAnnotation()
-                If myAnnotation.Select3(bol1, SelData) Then bol1 = True
+                If myAnnotation.Select3(bSelected, SelData) Then bSelected = True
                 myCenterMark = myCenterMark.GetNext
             Loop
             drawDoc.EditDelete()
@@ -535,9 +535,9 @@ Partial Public Class FormNest01
             ' example, an outline width of 0.1234 m becomes 123.
             For i As Integer = 0 To 2
                 dblPosX(i) = Int(dblPosX(i) * 1000)
-                dblY1(i) = Int(dblY1(i) * 1000)
-                dblax(i) = Int(dblax(i) * 1000)
-                dbltx(i) = Int(dbltx(i) * 1000)
+                dblPosY(i) = Int(dblPosY(i) * 1000)
+                dblViewWidth(i) = Int(dblViewWidth(i) * 1000)
+                dblViewHeight(i) = Int(dblViewHeight(i) * 1000)
             Next
 
             ' From here on the sheet size is in millimetres. The BgBe block therefore reads the
@@ -546,13 +546,13 @@ Partial Public Class FormNest01
             dblSheetHeight *= 1000
             ' These are the free width and height left beside view 0 and its neighbours. They are
             ' rounded to whole millimetres.
-            Dim gapWidth As Integer = dblSheetWidth - dblax(0) - dblax(1)
-            Dim gapHeight As Integer = dblSheetHeight - dbltx(0) - dbltx(2)
+            Dim gapWidth As Integer = dblSheetWidth - dblViewWidth(0) - dblViewWidth(1)
+            Dim gapHeight As Integer = dblSheetHeight - dblViewHeight(0) - dblViewHeight(2)
             ' If a quarter-sheet margin plus the two views no longer fits in either direction, the
             ' sheet goes one entry coarser, at most to 1:200, so that the fourth view can stay one
             ' entry coarser still. The views are then measured again at the new scale.
-            If dblSheetWidth / 4 + dblax(0) + dblax(1) > dblSheetWidth Or
-            dblSheetHeight / 4 + dbltx(0) + dbltx(2) > dblSheetHeight Then
+            If dblSheetWidth / 4 + dblViewWidth(0) + dblViewWidth(1) > dblSheetWidth Or
+            dblSheetHeight / 4 + dblViewHeight(0) + dblViewHeight(2) > dblSheetHeight Then
                 If intScIndex < 7 Then intScIndex += 1
                 If swSheet.SetScale(1, ScaleArrayDrw(intScIndex), True, True) = False Then MessageBox.Show("SetScale = False")
                 lstNestSw.Items.Add("  intScIndex:     " & intScIndex)
@@ -560,15 +560,15 @@ Partial Public Class FormNest01
                 IswDrawing.EditRebuild()
                 For i As Integer = 0 To 2
                     Outline = ArrViews(i).GetOutline
-                    dblax(i) = Int((Outline(2) - Outline(0)) * 1000)
-                    dbltx(i) = Int((Outline(3) - Outline(1)) * 1000)
+                    dblViewWidth(i) = Int((Outline(2) - Outline(0)) * 1000)
+                    dblViewHeight(i) = Int((Outline(3) - Outline(1)) * 1000)
                 Next
-                gapWidth = dblSheetWidth - dblax(0) - dblax(1)
-                gapHeight = dblSheetHeight - dbltx(0) - dbltx(2)
+                gapWidth = dblSheetWidth - dblViewWidth(0) - dblViewWidth(1)
+                gapHeight = dblSheetHeight - dblViewHeight(0) - dblViewHeight(2)
             End If
             '\ Die erste ansicht soll in der oberen Linkbox der Seite----------------------------------------
 
-            Mp = New Double() {((gapWidth / 4) + dblax(0) / 2) / 1000, ((gapHeight / 4 * 3) + dbltx(2) + dbltx(0) / 2) / 1000}
+            Mp = New Double() {((gapWidth / 4) + dblViewWidth(0) / 2) / 1000, ((gapHeight / 4 * 3) + dblViewHeight(2) + dblViewHeight(0) / 2) / 1000}
             ' The free width is split in quarters around the two upper views. Example: sheet 420
             ' mm, views 100 and 120 mm wide, gap 200. View 0 is centred at 50 + 50 = 100 mm and
             ' view 1 at 150 + 100 + 60 = 310 mm. The values are divided by 1000 because Position
@@ -577,12 +577,12 @@ Partial Public Class FormNest01
 
             '\ 2te Ansicht soll gleich rechts von erste hin---------------------------------------
 
-            Mp = New Double() {((gapWidth / 4 * 3) + dblax(0) + dblax(1) / 2) / 1000, ((gapHeight / 4 * 3) + dbltx(2) + dbltx(0) / 2) / 1000}
+            Mp = New Double() {((gapWidth / 4 * 3) + dblViewWidth(0) + dblViewWidth(1) / 2) / 1000, ((gapHeight / 4 * 3) + dblViewHeight(2) + dblViewHeight(0) / 2) / 1000}
             ArrViews(1).Position = Mp
 
 
             '\ Und jetz die dritte Ansicht.-----------------------------------------------------
-            Mp = New Double() {((gapWidth / 4) + dblax(0) / 2) / 1000, ((gapHeight / 4) + dbltx(2) / 2) / 1000}
+            Mp = New Double() {((gapWidth / 4) + dblViewWidth(0) / 2) / 1000, ((gapHeight / 4) + dblViewHeight(2) / 2) / 1000}
             ' The lower view sits under view 0 at the same x. Its centre is a quarter of the
             ' vertical gap plus half its own height.
             ArrViews(2).Position = Mp
@@ -608,15 +608,15 @@ Partial Public Class FormNest01
                     Outline = drwView.GetOutline
                     Pos = drwView.Position
                     dblPosX(0) = Pos(0)
-                    dblY1(0) = Pos(1)
-                    dblax(0) = Outline(2) - Outline(0)
-                    dbltx(0) = Outline(3) - Outline(1)
+                    dblPosY(0) = Pos(1)
+                    dblViewWidth(0) = Outline(2) - Outline(0)
+                    dblViewHeight(0) = Outline(3) - Outline(1)
 
-                    bol1 = False
+                    bSelected = False
                     myCenterMark = drwView.GetFirstCenterMark
                     Do Until myCenterMark Is Nothing
                         myAnnotation = myCenterMark.GetAnnotation()
-                        If myAnnotation.Select3(bol1, SelData) Then bol1 = True
+                        If myAnnotation.Select3(bSelected, SelData) Then bSelected = True
                         myCenterMark = myCenterMark.GetNext
                     Loop
                     drawDoc.EditDelete()
@@ -641,14 +641,14 @@ Partial Public Class FormNest01
                     Outline = drwView.GetOutline
                     Pos = drwView.Position
                     dblPosX(1) = Pos(0)
-                    dblY1(1) = Pos(1)
-                    dblax(1) = Outline(2) - Outline(0)
-                    dbltx(1) = Outline(3) - Outline(1)
-                    bol1 = False
+                    dblPosY(1) = Pos(1)
+                    dblViewWidth(1) = Outline(2) - Outline(0)
+                    dblViewHeight(1) = Outline(3) - Outline(1)
+                    bSelected = False
                     myCenterMark = drwView.GetFirstCenterMark
                     Do Until myCenterMark Is Nothing
                         myAnnotation = myCenterMark.GetAnnotation()
-                        If myAnnotation.Select3(bol1, SelData) Then bol1 = True
+                        If myAnnotation.Select3(bSelected, SelData) Then bSelected = True
                         myCenterMark = myCenterMark.GetNext
                     Loop
                     drawDoc.EditDelete()
@@ -673,14 +673,14 @@ Partial Public Class FormNest01
                     Outline = drwView.GetOutline
                     Pos = drwView.Position
                     dblPosX(2) = Pos(0)
-                    dblY1(2) = Pos(1)
-                    dblax(2) = Outline(2) - Outline(0)
-                    dbltx(2) = Outline(3) - Outline(1)
-                    bol1 = False
+                    dblPosY(2) = Pos(1)
+                    dblViewWidth(2) = Outline(2) - Outline(0)
+                    dblViewHeight(2) = Outline(3) - Outline(1)
+                    bSelected = False
                     myCenterMark = drwView.GetFirstCenterMark
                     Do Until myCenterMark Is Nothing
                         myAnnotation = myCenterMark.GetAnnotation()
-                        If myAnnotation.Select3(bol1, SelData) Then bol1 = True
+                        If myAnnotation.Select3(bSelected, SelData) Then bSelected = True
                         myCenterMark = myCenterMark.GetNext
                     Loop
                     drawDoc.EditDelete()
@@ -722,17 +722,17 @@ Partial Public Class FormNest01
                     drawDoc.ClearSelection2(True)
                     For i As Integer = 0 To 2
                         dblPosX(i) = Int(dblPosX(i) * 1000)
-                        dblY1(i) = Int(dblY1(i) * 1000)
-                        dblax(i) = Int(dblax(i) * 1000)
-                        dbltx(i) = Int(dbltx(i) * 1000)
+                        dblPosY(i) = Int(dblPosY(i) * 1000)
+                        dblViewWidth(i) = Int(dblViewWidth(i) * 1000)
+                        dblViewHeight(i) = Int(dblViewHeight(i) * 1000)
                     Next
 
                     dblSheetWidth *= 1000
                     dblSheetHeight *= 1000
-                    gapWidth = dblSheetWidth - dblax(0) - dblax(1)
-                    gapHeight = dblSheetHeight - dbltx(0) - dbltx(2)
-                    If dblSheetWidth / 4 + dblax(0) + dblax(1) > dblSheetWidth Or
-                    dblSheetHeight / 4 + dbltx(0) + dbltx(2) > dblSheetHeight Then
+                    gapWidth = dblSheetWidth - dblViewWidth(0) - dblViewWidth(1)
+                    gapHeight = dblSheetHeight - dblViewHeight(0) - dblViewHeight(2)
+                    If dblSheetWidth / 4 + dblViewWidth(0) + dblViewWidth(1) > dblSheetWidth Or
+                    dblSheetHeight / 4 + dblViewHeight(0) + dblViewHeight(2) > dblSheetHeight Then
                         If intScIndex < 7 Then intScIndex += 1
                         If swSheet.SetScale(1, ScaleArrayDrw(intScIndex), True, True) = False Then MessageBox.Show("SetScale = False")
                         lstNestSw.Items.Add("  intScIndex:     " & intScIndex)
@@ -740,25 +740,25 @@ Partial Public Class FormNest01
                         IswDrawing.EditRebuild()
                         For i As Integer = 0 To 2
                             Outline = ArrViews(i).GetOutline
-                            dblax(i) = Int((Outline(2) - Outline(0)) * 1000)
-                            dbltx(i) = Int((Outline(3) - Outline(1)) * 1000)
+                            dblViewWidth(i) = Int((Outline(2) - Outline(0)) * 1000)
+                            dblViewHeight(i) = Int((Outline(3) - Outline(1)) * 1000)
                         Next
-                        gapWidth = dblSheetWidth - dblax(0) - dblax(1)
-                        gapHeight = dblSheetHeight - dbltx(0) - dbltx(2)
+                        gapWidth = dblSheetWidth - dblViewWidth(0) - dblViewWidth(1)
+                        gapHeight = dblSheetHeight - dblViewHeight(0) - dblViewHeight(2)
                     End If
                     '\ Die erste ansicht soll in der oberen Linkbox der Seite----------------------------------------
 
-                    Mp = New Double() {((gapWidth / 4) + dblax(0) / 2) / 1000, ((gapHeight / 4 * 3) + dbltx(2) + dbltx(0) / 2) / 1000}
+                    Mp = New Double() {((gapWidth / 4) + dblViewWidth(0) / 2) / 1000, ((gapHeight / 4 * 3) + dblViewHeight(2) + dblViewHeight(0) / 2) / 1000}
                     ArrViews(0).Position = Mp
 
                     '\ 2te Ansicht soll gleich rechts von erste hin---------------------------------------
 
-                    Mp = New Double() {((gapWidth / 4 * 3) + dblax(0) + dblax(1) / 2) / 1000, ((gapHeight / 4 * 3) + dbltx(2) + dbltx(0) / 2) / 1000}
+                    Mp = New Double() {((gapWidth / 4 * 3) + dblViewWidth(0) + dblViewWidth(1) / 2) / 1000, ((gapHeight / 4 * 3) + dblViewHeight(2) + dblViewHeight(0) / 2) / 1000}
                     ArrViews(1).Position = Mp
 
 
                     '\ Und jetz die dritte Ansicht.-----------------------------------------------------
-                    Mp = New Double() {((gapWidth / 4) + dblax(0) / 2) / 1000, ((gapHeight / 4) + dbltx(2) / 2) / 1000}
+                    Mp = New Double() {((gapWidth / 4) + dblViewWidth(0) / 2) / 1000, ((gapHeight / 4) + dblViewHeight(2) / 2) / 1000}
                     ArrViews(2).Position = Mp
 
                     IswDrawing.EditRebuild()
@@ -945,11 +945,11 @@ Partial Public Class FormNest01
                     ' In the flat pattern, center marks are only deleted and are never inserted
                     ' again.
                     If strMittelKreuDelete = "True" Then
-                        bol1 = False
+                        bSelected = False
                         myCenterMark = drwView.GetFirstCenterMark
                         Do Until myCenterMark Is Nothing
                             myAnnotation = myCenterMark.GetAnnotation()
-                            If myAnnotation.Select3(bol1, SelData) Then bol1 = True
+                            If myAnnotation.Select3(bSelected, SelData) Then bSelected = True
                             myCenterMark = myCenterMark.GetNext
                         Loop
                         drawDoc.EditDelete()
@@ -967,7 +967,7 @@ Partial Public Class FormNest01
 
             '\ Deleted BoundingBoxSketch from FeatureTreeBestücken so jeder Konfig Auch von Modell wird gelösche
             '\ Bzw. auf unterdrucken gesetzt.
-            If bolRahmenSketchDelete = "False" Then
+            If strRahmenSketchDelete = "False" Then
                 Dim BBoxFeatureData As Object
                 BBoxFeatureData = IswModel.FeatureManager.CreateDefinition(swFeatureNameID_e.swFmBoundingBox)
                 BBoxFeatureData.IncludeHiddenBodies = False
