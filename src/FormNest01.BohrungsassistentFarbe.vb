@@ -98,7 +98,6 @@ Partial Public Class FormNest01
                 ' strBlatt holds the sheet of each entry in ArrViews at the same index. That sheet
                 ' has to be active before the view can be activated by name.
                 IswDrawing.ActivateSheet(strBlatt(iView))
-                Dim A As Boolean = False
 
                 If IswDrawing.ActivateView(ArrViews(iView).GetName2) = True Then
                     swView = IswDrawing.ActiveDrawingView
@@ -206,7 +205,6 @@ Partial Public Class FormNest01
                                     ' Each part must be above -1 and below 256, which means 0 to
                                     ' 255 for whole numbers.
                                     If dblR > -1 And dblR < 256 And dblG > -1 And dblG < 256 And dblB > -1 And dblB < 256 Then
-                                        Dim int As Integer = swWizardHoleFeatureData.Type
                                         varR = swFeature.GetMaterialPropertyValues2(swInConfigurationOpts_e.swThisConfiguration, varConfNames)
                                         If IsNothing(varR) Then
                                             Continue For
@@ -321,7 +319,6 @@ Partial Public Class FormNest01
                 If swFeature.GetTypeName2 = "HoleWzd" Then
                     swWizardHoleFeatureData = swFeature.GetDefinition
                     If Not IsNothing(swWizardHoleFeatureData) Then
-                        Dim holeTT As Integer = swWizardHoleFeatureData.Type
 
 
                         varR = swFeature.GetMaterialPropertyValues2(swInConfigurationOpts_e.swThisConfiguration, varConfNames)
