@@ -302,8 +302,7 @@ Partial Public Class FormNest01
                 bolAlles = True
             End If
 
-            Dim habench As Long = 198
-            IswModel.SetUserPreferenceToggle(habench, bolAlles)
+            IswModel.SetUserPreferenceToggle(198, bolAlles)
 
             IswModel.EditRebuild3()
 
