@@ -57,7 +57,7 @@ Partial Public Class FormNest01
         lstNestSw.Items.Add("Vorlage Blech: " & strVorlBe)
         lstNestSw.Items.Add("Vorlage Bg ohne Bearbeitung: " & strVorlBg)
         lstNestSw.Items.Add("Vorlage Bg mit Bearbeitung: " & strVorlBg1)
-        ' A missing template is only logged. The run stops at 254 if NewDocument then returns
+        ' A missing template is only logged. The run stops below if NewDocument then returns
         ' nothing.
         If Not File.Exists(strVorlTe) Then
             lstNestSw.Items.Add("Zeichnungsvorlage:   " & vbCrLf _
@@ -198,7 +198,7 @@ Partial Public Class FormNest01
                 Exit Sub
             End If
 
-            ' This selection name is used at 892 to delete the box sketch.
+            ' This selection name is used at the end to delete the box sketch.
             strFeatName = BgBeAusFea.GetTypeName2
             strSelFeaName = BgBeAusFea.GetNameForSelection(strFeatName)
             '\ Die Ausmaße der Box in den drei Richtungen
@@ -244,7 +244,7 @@ Partial Public Class FormNest01
                     If dblInhaltTeil = dblLB Then
                         bolBgLange = True
                         ' A longest extent along Y turns the first view by -90 degrees. bolBgLange
-                        ' gates this at 360.
+                        ' gates this when the first view is placed.
                         dblRotateAng = -Math.PI / 2
                         If dblLR = dblLA Then strPalName = "*Vorderseite"
                         If dblLR = dblLC Then strPalName = "*Rechts"
@@ -302,7 +302,7 @@ Partial Public Class FormNest01
             Dim dblScaleDrw As Double = dblInhaltWeite / dblSheetVerhaeltniss
             Dim intScIndex As Integer = 0
 
-            ' Only indices 0 to 7 are searched, so intScIndex + 1 at 467 still falls inside the
+            ' Only indices 0 to 7 are searched, so intScIndex + 1 below still falls inside the
             ' nine scale entries.
             For i As Integer = 0 To 7
                 If ScaleArrayDrw(i) > dblScaleDrw Then
@@ -507,12 +507,12 @@ Partial Public Class FormNest01
             drawDoc.Extension.SelectByID2(drwViewName, "DRAWINGVIEW", 0, 0, 0, False, 0, Nothing, 0)
 
             ' The fourth view is placed off the sheet, diagonal to the first view. It is then
-            ' rescaled and moved to the lower right quarter at 473.
+            ' rescaled and moved to the lower right quarter below.
             dblX = dblSheetWidth / 4 - dblSheetWidth / 2
             dblY = dblSheetHeight / 4 * 3 + dblSheetWidth / 2
             drwView = IswDrawing.CreateUnfoldedViewAt3(dblX, dblY, dblZ, False)
             ArrViews(3) = drwView
-            ' This view uses its own scale instead of the sheet's. It is set at 467 to the next
+            ' This view uses its own scale instead of the sheet's. It is set below to the next
             ' coarser entry. Example: sheet 1:2 gives this view 1/5.
             drwView.UseSheetScale = 0
 
@@ -801,7 +801,7 @@ Partial Public Class FormNest01
                                     BgBeAusFea = InitialFeature
                                     ' Any existing box sketch is deleted before a new box feature
                                     ' is created in this configuration. The new sketch is deleted
-                                    ' again at 742 once its size has been read.
+                                    ' again below once its size has been read.
                                     If IswModel.Extension.SelectByID2(BgBeAusFea.Name, "BBOXSKETCH", 0, 0, 0, False, 0, Nothing, 0) Then
                                         IswModel.EditDelete()
                                     End If
@@ -859,7 +859,7 @@ Partial Public Class FormNest01
                             Exit For
                         End If
                     Next i
-                    swSheet.SetScale(1, ScaleArrayDrw(intScIndex + 0), True, True)
+                    swSheet.SetScale(1, ScaleArrayDrw(intScIndex), True, True)
                     IswDrawing.EditRebuild()
                     lstNestSw.Items.Add("  intScIndex:     " & intScIndex)
 
@@ -902,7 +902,7 @@ Partial Public Class FormNest01
 
                     ' The sheet metal flat pattern must contain a sketch "Rahmen2" with lines
                     ' Line1 and Line3. If a selection fails, linLine1 is Nothing, the next access
-                    ' throws, and the Catch at 852 shows the message.
+                    ' throws, and the Catch of this block shows the message.
                     bolSelect = drawDoc.Extension.SelectByID2("Line1@Rahmen2@" & strComponentName & "@" & drwViewName, "EXTSKETCHSEGMENT", 0, 0, 0, False, 0, Nothing, 0)
                     Dim swSelMgrD As SelectionMgr
                     swSelMgrD = drawDoc.SelectionManager
@@ -922,9 +922,7 @@ Partial Public Class FormNest01
                     ' goes to the view position.
                     bolSelect = drawDoc.Extension.SelectByID2("Line1@Rahmen2@" & strComponentName & "@" & drwViewName, "EXTSKETCHSEGMENT", 0, 0, 0, False, 0, Nothing, 0)
                     Dim myDisplayDimension As IDisplayDimension
-                    Dim nullT As Object
-                    nullT = drawDoc.AddDimension2(varPosition(0), varPosition(1), 0)
-                    myDisplayDimension = nullT
+                    myDisplayDimension = drawDoc.AddDimension2(varPosition(0), varPosition(1), 0)
                     myDisplayDimension.CenterText = True
 
                     bolSelect = drawDoc.Extension.SelectByID2("Line3@Rahmen2@" & strComponentName & "@" & drwViewName, "EXTSKETCHSEGMENT", 0, 0, 0, False, 0, Nothing, 0)
@@ -938,8 +936,7 @@ Partial Public Class FormNest01
                     doubY1 = (splPoint1.Y + splPoint2.Y) / 2
                     bolSelect = drawDoc.Extension.SelectByID2("Line3@Rahmen2@" & strComponentName & "@" & drwViewName, "EXTSKETCHSEGMENT", 0, 0, 0, False, 0, Nothing, 0)
 
-                    nullT = drawDoc.AddDimension2(varPosition(0), varPosition(1), 0)
-                    myDisplayDimension = nullT
+                    myDisplayDimension = drawDoc.AddDimension2(varPosition(0), varPosition(1), 0)
                     myDisplayDimension.CenterText = True
 
                     ' In the flat pattern, center marks are only deleted and are never inserted
@@ -976,7 +973,7 @@ Partial Public Class FormNest01
                 BgBeAusFea = IswModel.FeatureManager.CreateFeature(BBoxFeatureData)
 
                 For i As Integer = 0 To ConfigNames.GetUpperBound(0)
-                    ' The original configuration is skipped here. ShowConfiguration2 at 896
+                    ' The original configuration is skipped here. ShowConfiguration2 below
                     ' returns to it afterwards.
                     If ConfigNames(i) <> swOriginalConfig Then
                         IswModel.ShowConfiguration2(ConfigNames(i))
