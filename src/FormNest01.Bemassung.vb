@@ -78,7 +78,7 @@ Partial Public Class FormNest01
                         intCounter += 1
 
                         ' The name array grows by one for each selected dimension. If no selected
-                        ' object is type 14, it stays Nothing and the per-view loop changes
+                        ' object is a dimension, it stays Nothing and the per-view loop changes
                         ' nothing. Selected dimensions are found again in the views by their
                         ' selection name.
                         ReDim Preserve strDispDimName(intCounter)

@@ -106,7 +106,7 @@ Partial Public Class FormNest01
                     ' lngSelectedType must have at least as many entries as objSelObj.
                     For j = 0 To objSelObj.GetUpperBound(0)
                         lstNestSw.Items.Add(lngSelectedType(j))
-                        ' Only entries of selection type 14 are cast to a display dimension. Other
+                        ' Only selected dimensions (swSelDIMENSIONS) are cast to a display dimension. Other
                         ' selections are listed by type but left unchanged.
                         If lngSelectedType(j) = swSelectType_e.swSelDIMENSIONS Then
                             Dim swDispDim As IDisplayDimension
