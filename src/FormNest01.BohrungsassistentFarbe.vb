@@ -5,8 +5,8 @@ Partial Public Class FormNest01
     Inherits System.Windows.Forms.Form
 
     Private Sub AnsichteAnStueckliste(ArrEnumName As Array, ArrEnumWert As Array, ArrEnumbol As Array)
-        ' 3 is the drawing document type, and the cast to IDrawingDoc below depends on it.
-        If ActDocTyp <> 3 Then
+        ' Drawings only: the cast to IDrawingDoc below depends on this check.
+        If ActDocTyp <> swDocumentTypes_e.swDocDRAWING Then
             lstNestSw.Items.Add("Nur für SLDDRW !!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!")
             Exit Sub
         End If
@@ -98,7 +98,6 @@ Partial Public Class FormNest01
                 ' strBlatt holds the sheet of each entry in ArrViews at the same index. That sheet
                 ' has to be active before the view can be activated by name.
                 IswDrawing.ActivateSheet(strBlatt(iView))
-                Dim A As Boolean = False
 
                 If IswDrawing.ActivateView(ArrViews(iView).GetName2) = True Then
                     swView = IswDrawing.ActiveDrawingView
@@ -206,7 +205,6 @@ Partial Public Class FormNest01
                                     ' Each part must be above -1 and below 256, which means 0 to
                                     ' 255 for whole numbers.
                                     If dblR > -1 And dblR < 256 And dblG > -1 And dblG < 256 And dblB > -1 And dblB < 256 Then
-                                        Dim int As Integer = swWizardHoleFeatureData.Type
                                         varR = swFeature.GetMaterialPropertyValues2(swInConfigurationOpts_e.swThisConfiguration, varConfNames)
                                         If IsNothing(varR) Then
                                             Continue For
@@ -321,7 +319,6 @@ Partial Public Class FormNest01
                 If swFeature.GetTypeName2 = "HoleWzd" Then
                     swWizardHoleFeatureData = swFeature.GetDefinition
                     If Not IsNothing(swWizardHoleFeatureData) Then
-                        Dim holeTT As Integer = swWizardHoleFeatureData.Type
 
 
                         varR = swFeature.GetMaterialPropertyValues2(swInConfigurationOpts_e.swThisConfiguration, varConfNames)
@@ -426,12 +423,11 @@ Partial Public Class FormNest01
             If strÖffnen = "True" Then
                 Dim myModelDoc As Object
                 ' ActivateDoc returns Nothing when the document isn't open, for example after the
-                ' close above. The document is then reopened from the stored path, and 1 is the
-                ' silent open option.
+                ' close above. The document is then reopened silently from the stored path.
                 myModelDoc = swApp.ActivateDoc(ActDocName)
 
                 If IsNothing(myModelDoc) Then
-                    IswModel = swApp.OpenDoc6(SSPfad, ActDocTyp, 1, "", sgErrors, sgWarnings)
+                    IswModel = swApp.OpenDoc6(SSPfad, ActDocTyp, swOpenDocOptions_e.swOpenDocOptions_Silent, "", sgErrors, sgWarnings)
                 Else
                     IswModel = myModelDoc
                 End If

@@ -6,9 +6,8 @@ Partial Public Class FormNest01
 
 
     Private Sub BemassungPfeilseiteEinstellen(ArrEnumName As Array, ArrEnumWert As Array, ArrEnumbol As Array)
-        ' Drawings only: ActDocTyp 3 is the drawing document type, and the cast to IDrawingDoc on
-        ' the next line depends on that check.
-        If ActDocTyp <> 3 Then
+        ' Drawings only: the cast to IDrawingDoc on the next line depends on this check.
+        If ActDocTyp <> swDocumentTypes_e.swDocDRAWING Then
             lstNestSw.Items.Add("Nur für SLDDRW !!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!")
             Exit Sub
         End If
@@ -75,11 +74,11 @@ Partial Public Class FormNest01
 
                 For i As Integer = 0 To objSelObj.GetUpperBound(0)
                     lstNestSw.Items.Add(lngSelectedType(i))
-                    If lngSelectedType(i) = 14 Then
+                    If lngSelectedType(i) = swSelectType_e.swSelDIMENSIONS Then
                         intCounter += 1
 
                         ' The name array grows by one for each selected dimension. If no selected
-                        ' object is type 14, it stays Nothing and the per-view loop changes
+                        ' object is a dimension, it stays Nothing and the per-view loop changes
                         ' nothing. Selected dimensions are found again in the views by their
                         ' selection name.
                         ReDim Preserve strDispDimName(intCounter)
@@ -100,8 +99,8 @@ Partial Public Class FormNest01
                 If IswDrawing.ActivateView(ArrViews(i).GetName2) Then
 
                     Dim swview As IView = IswDrawing.ActiveDrawingView
-                    Dim swVorlage As ISheet = swview.Sheet
-                    Dim oObjects As Object = swVorlage.GetProperties2
+                    Dim swSheet As ISheet = swview.Sheet
+                    Dim oObjects As Object = swSheet.GetProperties2
                     Dim Blattstyp As Integer = oObjects(0)
                     Dim A As Double = 0
                     ' The first sheet property selects which adjustment applies. Codes 11 down to
@@ -120,7 +119,7 @@ Partial Public Class FormNest01
                     A = doubScale * 1400 * (1.0 + A / 1000)
 
 
-                    Dim doubSca1 As Double = swview.ScaleDecimal
+                    Dim doubViewScale As Double = swview.ScaleDecimal
                     lstNestSw.Items.Add("ArrViews(i).GetName2" & ArrViews(i).GetName2)
                     Dim ArrDispDim As Object = swview.GetDisplayDimensions()
                     If Not IsNothing(ArrDispDim) Then
@@ -143,12 +142,12 @@ Partial Public Class FormNest01
                                                 If strPfeilSeit = "3" Then DispDimen.ArrowSide = 3
                                                 If strPfeilSeit = "5" Then
 
-                                                    Dim DimDispDime As IDimension = DispDimen.GetDimension2(0)
+                                                    Dim iDimension As IDimension = DispDimen.GetDimension2(0)
                                                     lstNestSw.Items.Add("intDispDimTyp: " & intDispDimTyp)
                                                     ' The dimension value times the view scale is
                                                     ' compared against the sheet threshold A. Values
                                                     ' below it put the arrows on side 1.
-                                                    Dim doubDispSizePrintAbstand As Double = DimDispDime.Value * doubSca1
+                                                    Dim doubDispSizePrintAbstand As Double = iDimension.Value * doubViewScale
 
                                                     ' In this branch a dimension whose Type2 is not 2 is
                                                     ' forced to ArrowSide 0. The all-views branch below
@@ -176,8 +175,8 @@ Partial Public Class FormNest01
                                     If strPfeilSeit = "3" Then DispDimen.ArrowSide = 3
                                     If strPfeilSeit = "5" Then
 
-                                        Dim DimDispDime As IDimension = DispDimen.GetDimension2(0)
-                                        Dim doubDispSizePrintAbstand As Double = DimDispDime.Value * doubSca1
+                                        Dim iDimension As IDimension = DispDimen.GetDimension2(0)
+                                        Dim doubDispSizePrintAbstand As Double = iDimension.Value * doubViewScale
                                         lstNestSw.Items.Add("intDispDimTyp: " & intDispDimTyp)
                                         If intDispDimTyp = 2 Then
 
@@ -222,7 +221,7 @@ Partial Public Class FormNest01
     End Sub
 
     Private Sub BemassungPfeileTyp(ArrEnumName As Array, ArrEnumWert As Array, ArrEnumbol As Array)
-        If ActDocTyp <> 3 Then
+        If ActDocTyp <> swDocumentTypes_e.swDocDRAWING Then
             lstNestSw.Items.Add("Nur für SLDDRW !!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!")
             Exit Sub
         End If
@@ -258,7 +257,7 @@ Partial Public Class FormNest01
 
                     For i As Integer = 0 To objSelObj.GetUpperBound(0)
                         lstNestSw.Items.Add(lngSelectedType(i))
-                        If lngSelectedType(i) = 14 Then
+                        If lngSelectedType(i) = swSelectType_e.swSelDIMENSIONS Then
                             ' Selected dimensions are changed directly through the selection
                             ' objects, so no sheet or view has to be activated.
                             Dim DispDimen As IDisplayDimension = objSelObj(i)
@@ -300,12 +299,12 @@ Partial Public Class FormNest01
         End Try
     End Sub
     Private Sub BemassungText(ArrEnumName As Array, ArrEnumWert As Array, ArrEnumbol As Array)
-        If ActDocTyp <> 3 Then
+        If ActDocTyp <> swDocumentTypes_e.swDocDRAWING Then
             lstNestSw.Items.Add("Nur für SLDDRW !!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!")
             Exit Sub
         End If
         IswDrawing = IswModel
-        Dim strBereich As String = ""
+        Dim strNurText As String = ""
         Dim strPrefix As String = ""
         Dim strSuffix As String = ""
         Dim strText1 As String = ""
@@ -318,7 +317,7 @@ Partial Public Class FormNest01
 
             For i As Integer = 0 To ArrEnumName.GetUpperBound(0)
                 ' Anzeige Nurtext Auswert.
-                If ArrEnumName(i) = "Nur Text" Then strBereich = ArrEnumWert(i)
+                If ArrEnumName(i) = "Nur Text" Then strNurText = ArrEnumWert(i)
                 If ArrEnumName(i) = "Prefix" Then strPrefix = ArrEnumWert(i)
                 If ArrEnumName(i) = "Suffix" Then strSuffix = ArrEnumWert(i)
                 If ArrEnumName(i) = "Text oben" Then strText1 = ArrEnumWert(i)
@@ -332,7 +331,7 @@ Partial Public Class FormNest01
 
                     For i As Integer = 0 To objSelObj.GetUpperBound(0)
                         lstNestSw.Items.Add(lngSelectedType(i))
-                        If lngSelectedType(i) = 14 Then
+                        If lngSelectedType(i) = swSelectType_e.swSelDIMENSIONS Then
                             Dim DispDimen As IDisplayDimension = objSelObj(i)
                             lstNestSw.Items.Add(" DispDim.GetNameForSelection:   " & DispDimen.GetNameForSelection)
                             If Not IsNothing(DispDimen) Then
@@ -340,7 +339,7 @@ Partial Public Class FormNest01
                                 ' from ArrEnumName leaves its variable at "", which is not "0~0",
                                 ' so that text is overwritten with an empty string. The same holds
                                 ' in the all-views branch below.
-                                If strBereich <> "0~0" Then DispDimen.SetText(0, strBereich)
+                                If strNurText <> "0~0" Then DispDimen.SetText(0, strNurText)
                                 If strPrefix <> "0~0" Then DispDimen.SetText(1, strPrefix)
                                 If strSuffix <> "0~0" Then DispDimen.SetText(2, strSuffix)
                                 If strText1 <> "0~0" Then DispDimen.SetText(3, strText1)
@@ -364,7 +363,7 @@ Partial Public Class FormNest01
                                 For ii As Integer = 0 To UBound(ArrDispDim)
                                     Dim DispDimen As IDisplayDimension = ArrDispDim(ii)
                                     If Not IsNothing(DispDimen) Then
-                                        If strBereich <> "0~0" Then DispDimen.SetText(0, strBereich)
+                                        If strNurText <> "0~0" Then DispDimen.SetText(0, strNurText)
                                         If strPrefix <> "0~0" Then DispDimen.SetText(1, strPrefix)
                                         If strSuffix <> "0~0" Then DispDimen.SetText(2, strSuffix)
                                         If strText1 <> "0~0" Then DispDimen.SetText(3, strText1)
@@ -394,7 +393,7 @@ Partial Public Class FormNest01
         End Try
     End Sub
     Private Sub BemassungTextZentrieren(ArrEnumName As Array, ArrEnumWert As Array, ArrEnumbol As Array)
-        If ActDocTyp <> 3 Then
+        If ActDocTyp <> swDocumentTypes_e.swDocDRAWING Then
             lstNestSw.Items.Add("Nur für SLDDRW !!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!!")
             Exit Sub
         End If
@@ -425,7 +424,7 @@ Partial Public Class FormNest01
 
                     For i As Integer = 0 To objSelObj.GetUpperBound(0)
                         lstNestSw.Items.Add(lngSelectedType(i))
-                        If lngSelectedType(i) = 14 Then
+                        If lngSelectedType(i) = swSelectType_e.swSelDIMENSIONS Then
                             Dim DispDimen As IDisplayDimension = objSelObj(i)
                             lstNestSw.Items.Add(" DispDim.GetNameForSelection:   " & DispDimen.GetNameForSelection)
                             DispDimen.CenterText = bolCenteret
