@@ -1,5 +1,4 @@
 Imports SolidWorks.Interop.sldworks
-Imports SolidWorks.Interop.swconst
 
 Partial Public Class FormNest01
     Inherits System.Windows.Forms.Form

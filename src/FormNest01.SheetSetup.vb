@@ -8,7 +8,7 @@ Partial Public Class FormNest01
     ''' repeated name the last entry wins.
     ''' </summary>
     Private Sub SheetSetup(ArrEnumName As Array, ArrEnumWert As Array, ArrEnumbol As Array)
-        If ActDocTyp <> SolidWorks.Interop.swconst.swDocumentTypes_e.swDocDRAWING Then
+        If ActDocTyp <> swDocumentTypes_e.swDocDRAWING Then
             lstNestSw.Items.Add("Nur für SLDDRW !!! -------------------------------   ")
             Exit Sub
         End If
